@@ -1054,7 +1054,7 @@ L1:         '
                 For Each pApLayer In apLayers
                     If pApLayer.pLayer Is Nothing Then
                         apProgMgr.SetMsg("Loading " & pApLayer.Name)
-                        If pApLayer.LayerType = ApFramework9.ApLayerType.ApFeatureLayer Then
+                        If pApLayer.LayerType = ApFramework9.ApLayerType.FeatureLayer Then
                             pFC = apProgMgr.pUtils.OpenFeatureClass(pVectorWS, pApLayer.Name)
                             If pFC Is Nothing Then
                                 pFC = apProgMgr.pUtils.OpenFeatureClass(pAccessWS, pApLayer.Name)

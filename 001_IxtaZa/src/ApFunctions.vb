@@ -570,12 +570,12 @@ Public Class ApFunctions
             ' built so far, possibly Nothing, is still returned.
             Call ApConfigG.write2Log("ApFunction.extractByPolygon, i=" & i & ", " & ex.ToString, True, tickStart)
         Finally
-            ' The Spatial Analyst operators are COM objects; releasing them here frees them
+            ' Spatial Analyst operators that are COM objects are released here, which frees them
             ' without waiting for garbage collection.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(pRasterExtractOp)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pRasterExtractOp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pRasterExtractOp)
             pRasterExtractOp = Nothing
-            If Not pRasterMathOp Is Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pRasterMathOp)
-            If Not pRasCondOp Is Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pRasCondOp)
+            If Not pRasterMathOp Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pRasterMathOp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pRasterMathOp)
+            If Not pRasCondOp Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pRasCondOp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pRasCondOp)
         End Try
         Try
             If (ApConfig.apProgMgr.iProgDebug <> 0) Then

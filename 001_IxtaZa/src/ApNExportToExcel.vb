@@ -133,10 +133,10 @@ Public Class ApNExportToExcel
                 aLayers = New ApFramework9.ApLayers
                 With aLayers
                     'define a layer to be exported
-                    pApLayer = .Create("Export2Excel", True, ApFramework9.ApLayerType.ApExcelType, _
-                            ApFramework9.ApLayerCreation.ApNone, Nothing, esriGeometryType.esriGeometryAny, _
-                            esriFeatureType.esriFTSimple, False, "", "Layer to export", "", "", ApFramework9.ApHas.ApNo, _
-                            ApFramework9.ApHas.ApNo, "", True)
+                    pApLayer = .Create("Export2Excel", True, ApFramework9.ApLayerType.FeatureLayerOrTable, _
+                            ApFramework9.ApLayerCreation.E_CanNotCreate, Nothing, esriGeometryType.esriGeometryAny, _
+                            esriFeatureType.esriFTSimple, False, "", "Layer to export", "", "", ApFramework9.ApHas.E_HasNot, _
+                            ApFramework9.ApHas.E_HasNot, "", True)
                     ' Same key as ApNConfig.K_RecIndex.
                     pApLayer.AdditionalParams = "RECINDEX=1"
                     .Add(pApLayer, pApLayer.TagName)
@@ -149,7 +149,7 @@ Public Class ApNExportToExcel
                 pApLayer.ForInput = True
                 For Each aField In pApLayer.Fields
                     ' Every field is flagged as existing but not required before the layer lookup.
-                    aField.MustExist = ApFramework9.ApLayerReadiness.ApExist
+                    aField.MustExist = ApFramework9.ApFieldMustExist.K_TRUE
                     aField.Required = False
                 Next
             Next pApLayer

@@ -2,7 +2,7 @@ namespace ApFramework9 {
     using System.Runtime.InteropServices;
     using System;
     using System.Collections;
-    using Missing = System.Runtime.InteropServices.Missing;
+    using Missing = System.Reflection.Missing;
     using VBA;
     using VBRUN;
     using stdole;

@@ -135,6 +135,29 @@ using ESRI.ArcGIS.Carto;
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(0x60030029), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern dCollection GetAdditionalParams([MarshalAs(UnmanagedType.BStr), In, Out, Optional, DefaultParameterValue("")] ref string sParams, [DefaultParameterValue(";"), Out, Optional, MarshalAs(UnmanagedType.BStr), In] ref string ParameterSep, [DefaultParameterValue("="), Optional, MarshalAs(UnmanagedType.BStr), In, Out] ref string KeyValueSep, [In, Out, DefaultParameterValue(false), Optional] ref bool bRecalculate);
+        // The properties of the coclass interface ApLayer (Fields beside get_Fields/set_Fields above).
+        [DispId(1745027072)]
+        public virtual extern string TagName { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
+        [DispId(1745027073)]
+        public virtual extern string Name { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
+        [DispId(1745027074)]
+        public virtual extern string Alias { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
+        [DispId(1745027075)]
+        public virtual extern string Desc { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
+        [DispId(1745027076)]
+        public virtual extern ApLayerType LayerType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
+        [DispId(1745027077)]
+        public virtual extern esriGeometryType ShapeType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
+        [DispId(1745027078)]
+        public virtual extern bool ForInput { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        [DispId(1745027079)]
+        public virtual extern string AdditionalParams { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        [DispId(1745027080)]
+        public virtual extern ILayer pLayer { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        [DispId(1745027081)]
+        public virtual extern ITable pTable { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
+        [DispId(0x68030012)]
+        extern ApFields ApLayer.Fields { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
     }
 
     [ComImport, Guid("660F20DC-D61A-4776-92F8-73E6653988DB"), TypeLibType((short) 2), ClassInterface((short) 0)]
@@ -225,5 +248,8 @@ using ESRI.ArcGIS.Carto;
         [return: MarshalAs(UnmanagedType.BStr)]
         [DispId(0x60030014), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern string toString([MarshalAs(UnmanagedType.BStr), Optional, In, Out, DefaultParameterValue("")] ref string LeadingSpaces);
+        // Count of the interface _ApLayers.
+        [DispId(0x68030004)]
+        public virtual extern int Count { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
     }
 }

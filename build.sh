@@ -1,0 +1,10 @@
+#!/usr/bin/env bash
+# Builds every part into bin/ and runs the tests under Mono (windows under Xvfb).
+set -euo pipefail
+cd "$(dirname "$0")"
+mkdir -p bin
+gcc -shared -fPIC -O2 -o bin/libimagehlp.so stubs/imagehlp/imagehlp.c
+dotnet build IxtaZa.slnx -nologo -v:q
+runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/nunit.consolerunner/3.16.3/tools/nunit3-console.exe)
+export MONO_IOMAP=all
+xvfb-run -a mono "$runner" bin/IxtaZa.Tests.dll --noresult --labels=Off "$@"

@@ -1,0 +1,111 @@
+// Stand-in for ArcObjects ESRI.ArcGIS.Geodatabase over shapefiles and dBASE files (read with
+// NetTopologySuite.IO.Esri.Shapefile), see README.md. Interfaces carry the members the callers use.
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Runtime.InteropServices;
+using ESRI.ArcGIS.esriSystem;
+using ESRI.ArcGIS.Geometry;
+
+namespace ESRI.ArcGIS.Geodatabase
+{
+    public enum esriFeatureType { esriFTSimple = 1 }
+    public enum esriFieldType
+    {
+        esriFieldTypeSmallInteger = 0, esriFieldTypeInteger = 1, esriFieldTypeSingle = 2, esriFieldTypeDouble = 3,
+        esriFieldTypeString = 4, esriFieldTypeDate = 5, esriFieldTypeOID = 6, esriFieldTypeGeometry = 7, esriFieldTypeBlob = 8
+    }
+    public enum esriWorkspaceType { esriFileSystemWorkspace = 0, esriLocalDatabaseWorkspace = 1, esriRemoteDatabaseWorkspace = 2 }
+    public enum esriDatasetType { esriDTAny = 1, esriDTFeatureDataset = 4, esriDTFeatureClass = 5, esriDTTable = 10, esriDTRasterDataset = 12 }
+    public enum esriSpatialRelEnum { esriSpatialRelUndefined = 0, esriSpatialRelIntersects = 1 }
+
+    public interface IWorkspace { string PathName { get; } esriWorkspaceType Type { get; } }
+    public interface IWorkspaceFactory { IWorkspace OpenFromFile(string fileName, int hWnd); }
+    public interface IFeatureWorkspace
+    {
+        IFeatureClass OpenFeatureClass(string name);
+        ITable OpenTable(string name);
+        IFeatureDataset OpenFeatureDataset(string name);
+    }
+    public interface IWorkspaceDomains
+    {
+        IEnumDomain Domains { get; }
+        IDomain DomainByName(string domainName);
+        int AddDomain(IDomain domain);
+    }
+    public interface IWorkspaceEdit { }
+    public interface IDataset { string Name { get; } IWorkspace Workspace { get; } void Delete(); }
+    public interface IEnumDataset { IDataset Next(); void Reset(); }
+    public interface IDomain { string Name { get; set; } }
+    public interface ICodedValueDomain : IDomain
+    {
+        int CodeCount { get; }
+        void AddCode(object value, string name);
+        object get_Value(int index);
+        string get_Name(int index);
+    }
+    public interface IRangeDomain : IDomain { }
+    public interface IEnumDomain { IDomain Next(); void Reset(); }
+    public interface IGeometryDef { }
+
+    public interface IField { string Name { get; } string AliasName { get; } esriFieldType Type { get; } }
+    public interface IFields
+    {
+        int FieldCount { get; }
+        IField Field(int index);
+        int FindField(string name);
+        int FindFieldByAliasName(string name);
+    }
+    public interface IFieldsEdit { void DeleteField(IField field); }
+    public interface IRow { int OID { get; } object Value(int index); }
+    public interface IFeature : IRow { IGeometry Shape { get; } }
+    public interface ICursor { IFields Fields { get; } IRow NextRow(); }
+    public interface IFeatureCursor : ICursor { }
+    public interface IQueryFilter { string WhereClause { get; set; } }
+    public interface ISelectionSet
+    {
+        int Count { get; }
+        void Search(IQueryFilter queryFilter, bool recycling, out ICursor cursor);
+    }
+    public interface ITable
+    {
+        IFields Fields { get; }
+        int FindField(string name);
+        int RowCount(IQueryFilter queryFilter);
+        ICursor Search(IQueryFilter queryFilter, bool recycling);
+    }
+    public interface IFeatureClass
+    {
+        string AliasName { get; }
+        IFields Fields { get; }
+        int FindField(string name);
+        esriGeometryType ShapeType { get; }
+        IFeatureDataset FeatureDataset { get; }
+        int FeatureCount(IQueryFilter queryFilter);
+        IFeatureCursor Search(IQueryFilter queryFilter, bool recycling);
+    }
+    public interface IFeatureDataset { IEnumDataset Subsets { get; } }
+    public interface IGeoDataset { IEnvelope Extent { get; } ISpatialReference SpatialReference { get; } }
+
+    /// <summary>A query filter; WhereClause supports "FIELD = value" (value quoted or not) on one field.</summary>
+    public class QueryFilterClass : IQueryFilter { public string WhereClause { get; set; } = ""; }
+
+    /// <summary>A coded value domain held in memory.</summary>
+    public class CodedValueDomainClass : ICodedValueDomain, IClone
+    {
+        readonly List<KeyValuePair<object, string>> codes = new List<KeyValuePair<object, string>>();
+        public string Name { get; set; } = "";
+        public int CodeCount => codes.Count;
+        public void AddCode(object value, string name) => codes.Add(new KeyValuePair<object, string>(value, name));
+        public object get_Value(int index) => codes[index].Key;
+        public string get_Name(int index) => codes[index].Value;
+        public IClone Clone()
+        {
+            var c = new CodedValueDomainClass { Name = Name };
+            c.codes.AddRange(codes);
+            return c;
+        }
+    }
+}
