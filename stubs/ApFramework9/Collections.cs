@@ -137,9 +137,10 @@ namespace ApFramework9
         public string AdditionalParams { get; set; } = "";
         public ILayer pLayer { get; set; }
         public ITable pTable { get; internal set; }
-        public ApFields Fields { get; internal set; } = new ApFieldsClass();
-        internal ApLayerCreation CanCreate { get; set; }
+        internal ApFields Fields = new ApFieldsClass();
+        internal ApLayerCreation CanCreate;
 
+        ApFields ApLayer.Fields => Fields;
         public ApFields get_Fields() => Fields;
         public void set_Fields(object p0) => Fields = (ApFields)p0;
         public ApLayerCreation get_CanCreate() => CanCreate;
@@ -337,7 +338,7 @@ namespace ApFramework9
         public string Alias { get; internal set; } = "";
         internal string Desc { get; set; } = "";
         internal esriFieldType FieldType { get; set; } = esriFieldType.esriFieldTypeString;
-        internal short AllowNull { get; set; } = 1;
+        internal short AllowNull = 1;
         public ApFieldMustExist MustExist { get; set; }
         public bool Required { get; set; }
         public object Value { get; set; }

@@ -8,7 +8,6 @@ namespace VBA
     {
         readonly ArrayList items = new ArrayList();
         public void Add(object Item) => items.Add(Item);
-        public int Count => items.Count;
         public IEnumerator GetEnumerator() => items.GetEnumerator();
     }
 }
