@@ -337,8 +337,8 @@ Public Class ApConfig
                   Optional ByVal targetLocation As String = "", _
                   Optional ByVal pattern As String = "", _
                   Optional ByVal bOverwrite As Boolean = False)
-        If srcLocation = "" Then srcLocation = ApConfig.getAppPath() & "lyrFiles\"
-        If targetLocation = "" Then targetLocation = apProgMgr.pUtils.GetMxdPath(apProgMgr.pApp) & "lyrFiles\"
+        If srcLocation = "" Then srcLocation = ApConfig.getAppPath() & lyrFilePathWBS
+        If targetLocation = "" Then targetLocation = apProgMgr.pUtils.GetMxdPath(apProgMgr.pApp) & lyrFilePathWBS
         copyFiles(srcLocation, targetLocation, "*.*", False)
     End Sub
     Public Function getMXDPath() As String
@@ -748,16 +748,16 @@ Public Class ApConfig
                 End If
 
             End If
-            If dMapUnit2OutUnit = -1 Then        '
-                If sMsg = "" Then
-                    sMsg = "XY coordinate unit is not set "
-                Else
-                    sMsg = sMsg & vbCrLf & "XY coordinate unit is not set "
-                End If
-                dMapUnit2OutUnit = 1.0
-                getDatasetLinearUnitConv = False
-                Exit Function
+        End If
+        If dMapUnit2OutUnit = -1 Then        '
+            If sMsg = "" Then
+                sMsg = "XY coordinate unit is not set "
+            Else
+                sMsg = sMsg & vbCrLf & "XY coordinate unit is not set "
             End If
+            dMapUnit2OutUnit = 1.0
+            getDatasetLinearUnitConv = False
+            Exit Function
         End If
         dMapUnit2OutUnit = dMapUnit2OutUnit * Meter2OtherUnit(eOutUnit)
         Exit Function

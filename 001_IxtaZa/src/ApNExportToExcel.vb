@@ -83,11 +83,11 @@ Public Class ApNExportToExcel
                 m_ConfigNodeName = aProg.GetFunctionParam(ApConfig.configNodeName, "ExportToExcel", "TARGETCONFIG", "")
                 If (m_ConfigNodeName = "") Then m_ConfigNodeName = ApConfig.configNodeName
                 oApFunctionConfigNode = aProg.GetFunctionNode(m_ConfigNodeName, "ExportToExcel", "")
-                If (oApFunctionConfigNode Is Nothing) Then
+                If (oApFunctionConfigNode Is Nothing) AndAlso (oThisNode IsNot Nothing) Then
                     oProgParamNodes = aProg.GetProgramParamNode(m_ConfigNodeName, aProg.GetResString(ApFramework9.ApKeyConstants.strFunctionKeyWord), "")
-                    ' When the target configuration has no ExportToExcel node, the base node is
-                    ' deep-copied (cloneNode True) under the target's function parameters, so
-                    ' later lookups by m_ConfigNodeName find it.
+                    ' When the target configuration has no ExportToExcel node and the base has
+                    ' one, the base node is deep-copied (cloneNode True) under the target's
+                    ' function parameters, so later lookups by m_ConfigNodeName find it.
                     oApFunctionConfigNode = oProgParamNodes.appendChild(oThisNode.cloneNode(True))
                 End If
             Else
