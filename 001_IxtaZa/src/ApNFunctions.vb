@@ -212,6 +212,9 @@ Public Class ApNFunctions : Inherits ApFunctions
                                                 s = pProgMgr.pXMLMgr.GetAttributeValue(pXElem, pProgMgr.GetResString(ApFramework9.ApKeyConstants.K_STR_ID_CONST), Nothing)
                                                 If s <> "" Then
                                                     If pXNodesFC Is Nothing = False Then
+                                                        ' A fresh list of the map views for each layer id,
+                                                        ' since the walk below uses the list up.
+                                                        pXNodesFC = pXElemFC.childNodes()
                                                         pXNodeN = pXNodesFC.nextNode()
                                                         While pXNodeN Is Nothing = False
                                                             pXLayers = pProgMgr.pXMLMgr.GetChildNodeByName(pXNodeN, pProgMgr.GetResString(ApFramework9.ApKeyConstants.K_T_APLAYERS_CONST), True)

@@ -59,7 +59,9 @@ Public Class Dialogs
             If f.Modal AndAlso f.Visible AndAlso Not m_done.Contains(f) Then
                 m_done.Add(f)
                 Seen.Add(f.Text & ": " & TextOf(f))
-                If m_answers.Count > 0 Then m_answers.Dequeue()(f) Else f.Close()
+                ' Answered after this tick returns, so that a dialog the answer opens is seen too.
+                Dim answer As Action(Of Form) = If(m_answers.Count > 0, m_answers.Dequeue(), Sub(x) x.Close())
+                f.BeginInvoke(answer, f)
                 Exit For
             End If
         Next
