@@ -54,8 +54,7 @@ namespace ApFramework9
     [Guid("5C0E8A43-9D27-4B61-8E3F-2A7D4C1B9E05")]
     public enum ApHas
     {
-        E_HasNot = 0,
-        E_Has = 1
+        E_HasNot = 0
     }
 
     [Guid("7A3D1F92-4E6B-4C85-A0D7-3B9E2F6C8D14")]
@@ -282,7 +281,7 @@ namespace ApFramework9
     [CoClass(typeof(ApXmlMgrClass))]
     public interface ApXmlMgr
     {
-        /// <summary>The node at a path from the document ("Root/Child/Node[@Attr='value']/..."), or from pStartNode.</summary>
+        /// <summary>The node at a path from the document ("Root/Child/Node[@Attr='value']/...").</summary>
         [DispId(1610809344)]
         IXMLDOMNode GetNodeByName([MarshalAs(UnmanagedType.BStr)] string sPath, [Optional, DefaultParameterValue(null)] IXMLDOMNode pStartNode);
 
@@ -290,7 +289,7 @@ namespace ApFramework9
         [DispId(1610809345)]
         string GetAttributeValue(IXMLDOMNode pNode, [MarshalAs(UnmanagedType.BStr)] string sAttrName, [Optional, DefaultParameterValue("")] string sDefault);
 
-        /// <summary>The first child (with bChildOnly; else descendant) matching "Name" or "Name[@Attr='value']"; Nothing when none.</summary>
+        /// <summary>The first child matching "Name" or "Name[@Attr='value']"; Nothing when none.</summary>
         [DispId(1610809346)]
         IXMLDOMNode GetChildNodeByName(IXMLDOMNode pNode, [MarshalAs(UnmanagedType.BStr)] string sName, [Optional, DefaultParameterValue(true)] bool bChildOnly);
 
@@ -300,11 +299,11 @@ namespace ApFramework9
         [DispId(1610809348)]
         string GetFullPath(IXMLDOMNode pNode);
 
-        /// <summary>A new node of the document, with sText as its text, appended to pParent when one is given.</summary>
+        /// <summary>A new element of the document (not yet placed).</summary>
         [DispId(1610809349)]
         IXMLDOMNode CreateNode([MarshalAs(UnmanagedType.BStr)] string sName, [MarshalAs(UnmanagedType.BStr)] string sText, tagDOMNodeType NodeType, IXMLDOMNode pParent);
 
-        /// <summary>Appends pChild under pParent; with bReplace a child of the same name is replaced.</summary>
+        /// <summary>Appends pChild under pParent, replacing the children of the same name.</summary>
         [DispId(1610809350)]
         IXMLDOMNode InsertNodeUnder(IXMLDOMNode pParent, IXMLDOMNode pChild, [Optional, DefaultParameterValue(true)] bool bReplace);
     }

@@ -117,13 +117,7 @@ namespace ApFramework9
             return App(name) == null ? "" : name;
         }
 
-        XmlElement App(string name)
-        {
-            if (string.IsNullOrEmpty(name)) return null;
-            foreach (XmlNode n in xml.Document.DocumentElement?.ChildNodes ?? (System.Collections.IEnumerable)new XmlNode[0])
-                if (n is XmlElement e && e.Name == name) return e;
-            return null;
-        }
+        XmlElement App(string name) => Child(xml.Document.DocumentElement, name, false);
 
         static XmlElement Child(XmlNode parent, string name, bool create, string tag = null)
         {
@@ -209,7 +203,7 @@ namespace ApFramework9
                 if (n is XmlElement e)
                 {
                     ApLayer l = ApLayerStandIn.FromXml(e);
-                    string key = string.IsNullOrEmpty(sKeyAttr) ? "" : e.GetAttribute(sKeyAttr);
+                    string key = e.GetAttribute(sKeyAttr);
                     layers.Add(ref l, ref key);
                 }
             return layers;
@@ -282,17 +276,16 @@ namespace ApFramework9
             if (app is AppRef a) a.StatusMessage = sMsg ?? "";
         }
 
-        /// <summary>The log file: ApFramework9.log beside this assembly.</summary>
-        internal static string LogFile => Path.Combine(Path.GetDirectoryName(typeof(ApProgWorkMgrClass).Assembly.Location) ?? ".", "ApFramework9.log");
-
+        /// <summary>Appends a time-stamped line to ApFramework9.log beside this assembly.</summary>
         public void Write2LogFile(string sMsg, bool bTimeStamp = true)
         {
-            try { File.AppendAllText(LogFile, (bTimeStamp ? DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss ") : "") + sMsg + Environment.NewLine); }
+            string log = Path.Combine(Path.GetDirectoryName(typeof(ApProgWorkMgrClass).Assembly.Location) ?? ".", "ApFramework9.log");
+            try { File.AppendAllText(log, DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss ") + sMsg + Environment.NewLine); }
             catch (IOException) { }
             catch (UnauthorizedAccessException) { }
         }
 
-        /// <summary>Shows a message (e.g. XML text) in a window: a dialog when vbModal, else a window of its own.</summary>
+        /// <summary>Shows a message (e.g. XML text) in a dialog (the code asks for vbModal only).</summary>
         public void ShowMsgBox(string sMsg, string sTitle, object pOwner, VBRUN.FormShowConstants Modal = VBRUN.FormShowConstants.vbModal)
         {
             var form = new Form { Text = sTitle ?? "", Width = 520, Height = 400, StartPosition = FormStartPosition.CenterScreen };
@@ -303,10 +296,7 @@ namespace ApFramework9
             form.Controls.Add(ok);
             form.AcceptButton = ok;
             ok.Click += (s, e) => form.Close();
-            if (Modal == VBRUN.FormShowConstants.vbModal)
-                using (form) form.ShowDialog(pOwner as IWin32Window);
-            else
-                form.Show(pOwner as IWin32Window);
+            using (form) form.ShowDialog(pOwner as IWin32Window);
         }
     }
 }

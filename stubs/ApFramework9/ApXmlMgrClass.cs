@@ -4,6 +4,7 @@
 // ApFunctionConfigs/ApFunctionConfig[@TagName='DFHARBB-Application']/ApFunctionDatasets".
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Xml;
 using System.Xml.XPath;
 using MSXML2;
@@ -22,13 +23,13 @@ namespace ApFramework9
         }
 
         public IXMLDOMNode GetNodeByName(string sPath, IXMLDOMNode pStartNode = null) =>
-            DomNode.Wrap(Select(pStartNode == null ? Document : DomNode.Unwrap(pStartNode), (sPath ?? "").TrimStart('/')));
+            DomNode.Wrap(Select(Document, (sPath ?? "").TrimStart('/')));
 
         public string GetAttributeValue(IXMLDOMNode pNode, string sAttrName, string sDefault = "") =>
             DomNode.Unwrap(pNode) is XmlElement e && e.HasAttribute(sAttrName) ? e.GetAttribute(sAttrName) : sDefault ?? "";
 
         public IXMLDOMNode GetChildNodeByName(IXMLDOMNode pNode, string sName, bool bChildOnly = true) =>
-            DomNode.Wrap(Select(DomNode.Unwrap(pNode), (bChildOnly ? "" : ".//") + sName));
+            DomNode.Wrap(Select(DomNode.Unwrap(pNode), sName));
 
         public IXMLDOMNodeList GetChildNodesByName(IXMLDOMNode pNode, string sName)
         {
@@ -45,29 +46,16 @@ namespace ApFramework9
             return string.Join("/", steps);
         }
 
-        public IXMLDOMNode CreateNode(string sName, string sText, tagDOMNodeType NodeType, IXMLDOMNode pParent)
-        {
-            if (NodeType != tagDOMNodeType.NODE_ELEMENT)
-                throw new NotSupportedException("The ApFramework9 stand-in creates element nodes only.");
-            XmlElement e = Document.CreateElement(sName);
-            if (sText != null) e.InnerText = sText;
-            DomNode.Unwrap(pParent)?.AppendChild(e);
-            return DomNode.Wrap(e);
-        }
+        public IXMLDOMNode CreateNode(string sName, string sText, tagDOMNodeType NodeType, IXMLDOMNode pParent) =>
+            DomNode.Wrap(Document.CreateElement(sName));
 
         public IXMLDOMNode InsertNodeUnder(IXMLDOMNode pParent, IXMLDOMNode pChild, bool bReplace = true)
         {
             XmlNode parent = DomNode.Unwrap(pParent) ?? throw new ArgumentNullException(nameof(pParent));
             XmlNode child = DomNode.Unwrap(pChild);
-            if (bReplace)
-                foreach (XmlNode old in new List<XmlNode>(ParentChildren(parent, child.Name)))
-                    if (old != child) parent.RemoveChild(old);
+            foreach (XmlNode old in new List<XmlNode>(parent.ChildNodes.Cast<XmlNode>()))
+                if (old.Name == child.Name && old != child) parent.RemoveChild(old);
             return pParent.appendChild(pChild);
-        }
-
-        static IEnumerable<XmlNode> ParentChildren(XmlNode parent, string name)
-        {
-            foreach (XmlNode n in parent.ChildNodes) if (n.Name == name) yield return n;
         }
     }
 }

@@ -265,7 +265,7 @@ namespace ApFramework9
             return e;
         }
 
-        static Exception Unused() => new NotSupportedException("Not used by IxtaZa; the ApFramework9 stand-in does not provide it.");
+        internal static Exception Unused() => new NotSupportedException("Not used by IxtaZa; the ApFramework9 stand-in does not provide it.");
         short _ApLayer.Save2XML(ref ApXmlMgr oXMLMgr) => throw Unused();
         IXMLDOMNode _ApLayer.AsXmlNode() => throw Unused();
         IXMLDOMNode _ApLayer.UpdateNode() => throw Unused();
@@ -311,7 +311,7 @@ namespace ApFramework9
             };
         }
 
-        static Exception Unused() => new NotSupportedException("Not used by IxtaZa; the ApFramework9 stand-in does not provide it.");
+        static Exception Unused() => ApLayerStandIn.Unused();
         void _ApFields.Remove(ref object vntIndexKey) => throw Unused();
         ApField _ApFields.GetApFieldByName(ref string sName) => throw Unused();
         VBA.Collection _ApFields.GetApFieldsByName(ref string sName) => throw Unused();
@@ -353,7 +353,7 @@ namespace ApFramework9
 
         public string toString(ref string LeadingSpaces) => ApLayersStandIn.Indented(ToXml(new XmlDocument()), LeadingSpaces);
 
-        IXMLDOMNode _ApField.UpdateNode() => throw new NotSupportedException("Not used by IxtaZa; the ApFramework9 stand-in does not provide it.");
+        IXMLDOMNode _ApField.UpdateNode() => throw ApLayerStandIn.Unused();
 
         internal static ApFieldClass FromXml(XmlElement e)
         {

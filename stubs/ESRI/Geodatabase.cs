@@ -14,12 +14,13 @@ namespace ESRI.ArcGIS.Geodatabase
     public enum esriFeatureType { esriFTSimple = 1 }
     public enum esriFieldType
     {
-        esriFieldTypeSmallInteger = 0, esriFieldTypeInteger = 1, esriFieldTypeSingle = 2, esriFieldTypeDouble = 3,
+        esriFieldTypeSmallInteger = 0, esriFieldTypeInteger = 1, esriFieldTypeDouble = 3,
         esriFieldTypeString = 4, esriFieldTypeDate = 5, esriFieldTypeOID = 6, esriFieldTypeGeometry = 7, esriFieldTypeBlob = 8
     }
-    public enum esriWorkspaceType { esriFileSystemWorkspace = 0, esriLocalDatabaseWorkspace = 1, esriRemoteDatabaseWorkspace = 2 }
-    public enum esriDatasetType { esriDTAny = 1, esriDTFeatureDataset = 4, esriDTFeatureClass = 5, esriDTTable = 10, esriDTRasterDataset = 12 }
-    public enum esriSpatialRelEnum { esriSpatialRelUndefined = 0, esriSpatialRelIntersects = 1 }
+    public enum esriWorkspaceType { esriFileSystemWorkspace = 0, esriLocalDatabaseWorkspace = 1 }
+    public enum esriDatasetType { esriDTAny = 1 }
+    /// <summary>Named only in a 002 signature (ApUtilsGen.SpatialQuery).</summary>
+    public enum esriSpatialRelEnum { }
 
     public interface IWorkspace { string PathName { get; } esriWorkspaceType Type { get; } }
     public interface IWorkspaceFactory { IWorkspace OpenFromFile(string fileName, int hWnd); }
@@ -43,8 +44,6 @@ namespace ESRI.ArcGIS.Geodatabase
     {
         int CodeCount { get; }
         void AddCode(object value, string name);
-        object get_Value(int index);
-        string get_Name(int index);
     }
     public interface IRangeDomain : IDomain { }
     public interface IEnumDomain { IDomain Next(); void Reset(); }
@@ -99,8 +98,6 @@ namespace ESRI.ArcGIS.Geodatabase
         public string Name { get; set; } = "";
         public int CodeCount => codes.Count;
         public void AddCode(object value, string name) => codes.Add(new KeyValuePair<object, string>(value, name));
-        public object get_Value(int index) => codes[index].Key;
-        public string get_Name(int index) => codes[index].Value;
         public IClone Clone()
         {
             var c = new CodedValueDomainClass { Name = Name };

@@ -15,12 +15,12 @@ namespace ESRI.ArcGIS.Geometry
     {
         esriGeometryNull = 0, esriGeometryPoint = 1, esriGeometryMultipoint = 2, esriGeometryPolyline = 3,
         esriGeometryPolygon = 4, esriGeometryEnvelope = 5, esriGeometryPath = 6, esriGeometryAny = 7,
-        esriGeometryMultiPatch = 9, esriGeometryRing = 11, esriGeometryLine = 13, esriGeometryCircularArc = 14,
+        esriGeometryMultiPatch = 9, esriGeometryLine = 13, esriGeometryCircularArc = 14,
         esriGeometryBezier3Curve = 15, esriGeometryEllipticArc = 16, esriGeometryBag = 17, esriGeometryRay = 20
     }
     public enum esriGeometryDimension
     {
-        esriGeometryNoDimension = 0, esriGeometry0Dimension = 1, esriGeometry1Dimension = 2, esriGeometry2Dimension = 4
+        esriGeometry0Dimension = 1
     }
 
     public interface IGeometry

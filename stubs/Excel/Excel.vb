@@ -35,15 +35,15 @@ Public Class Application
         Set(ByVal value As Boolean)
             m_visible = value
             If value Then
-                If m_window Is Nothing OrElse m_window.IsDisposed Then
+                If LiveWindow() Is Nothing Then
                     m_window = New WorkbookWindow()
                     For Each wb As Workbook In m_workbooks.List
                         m_window.AddWorkbook(wb)
                     Next
                 End If
                 m_window.Show()
-            ElseIf m_window IsNot Nothing AndAlso Not m_window.IsDisposed Then
-                m_window.Hide()
+            Else
+                LiveWindow()?.Hide()
             End If
         End Set
     End Property
@@ -54,16 +54,21 @@ Public Class Application
         Throw New COMException("Cannot run the macro '" & CStr(Macro) & "'. The macro may not be available in this workbook or all macros may be disabled.", E_EXCEL)
     End Function
 
+    ''' <summary>The window while it is open, else Nothing.</summary>
+    Private Function LiveWindow() As WorkbookWindow
+        Return If(m_window IsNot Nothing AndAlso Not m_window.IsDisposed, m_window, Nothing)
+    End Function
+
     Friend Sub WorkbookAdded(ByVal wb As Workbook)
-        If m_window IsNot Nothing AndAlso Not m_window.IsDisposed Then m_window.AddWorkbook(wb)
+        LiveWindow()?.AddWorkbook(wb)
     End Sub
 
     Friend Sub CellChanged(ByVal ws As Worksheet, ByVal row As Integer, ByVal col As Integer)
-        If m_visible AndAlso m_window IsNot Nothing AndAlso Not m_window.IsDisposed Then m_window.CellChanged(ws, row, col)
+        If m_visible Then LiveWindow()?.CellChanged(ws, row, col)
     End Sub
 
     Friend Sub Renamed(ByVal wb As Workbook)
-        If m_window IsNot Nothing AndAlso Not m_window.IsDisposed Then m_window.Renamed(wb)
+        LiveWindow()?.Renamed(wb)
     End Sub
 End Class
 
@@ -128,18 +133,12 @@ Public Class Workbook
         End Get
     End Property
 
-    ''' <summary>A sheet by name (case-insensitive) or by 1-based position; "Subscript out of range"
-    ''' when there is none.</summary>
+    ''' <summary>A sheet by name (case-insensitive); "Subscript out of range" when there is none.</summary>
     Public ReadOnly Property Sheets(ByVal Index As Object) As Worksheet
         Get
-            If TypeOf Index Is String Then
-                For Each ws As Worksheet In SheetList
-                    If String.Equals(ws.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return ws
-                Next
-            ElseIf IsNumeric(Index) Then
-                Dim i As Integer = CInt(Index)
-                If i >= 1 AndAlso i <= SheetList.Count Then Return SheetList(i - 1)
-            End If
+            For Each ws As Worksheet In SheetList
+                If String.Equals(ws.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return ws
+            Next
             Throw New COMException("Subscript out of range", Application.DISP_E_BADINDEX)
         End Get
     End Property
@@ -205,8 +204,7 @@ Public Class Workbook
         m_app.Renamed(Me)
     End Sub
 
-    ''' <summary>Reads Worksheet/Table/Row/Cell/Data, honouring ss:Index (skipped rows and cells)
-    ''' and ss:MergeAcross (a merged cell takes the following columns too).</summary>
+    ''' <summary>Reads Worksheet/Table/Row/Cell/Data, honouring ss:Index (skipped rows and cells).</summary>
     Friend Sub Load(ByVal filename As String)
         Dim doc As New XmlDocument()
         doc.Load(filename)
@@ -236,8 +234,6 @@ Public Class Workbook
                                 ws.SetValue(r, c, text)
                         End Select
                     End If
-                    Dim merge As String = cellNode.GetAttribute("MergeAcross", NS)
-                    If merge <> "" Then c += CInt(merge)
                 Next
             Next
         Next

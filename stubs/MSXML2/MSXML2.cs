@@ -8,10 +8,7 @@ namespace MSXML2
 {
     public enum tagDOMNodeType
     {
-        NODE_INVALID = 0,
-        NODE_ELEMENT = 1,
-        NODE_ATTRIBUTE = 2,
-        NODE_TEXT = 3
+        NODE_ELEMENT = 1
     }
 
     public interface IXMLDOMNode

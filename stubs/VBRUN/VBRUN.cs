@@ -3,7 +3,6 @@ namespace VBRUN
 {
     public enum FormShowConstants
     {
-        vbModeless = 0,
         vbModal = 1
     }
 }
