@@ -329,9 +329,9 @@ Public Class ApConfig
         Return bInitConfigOk
     End Function
     ''' <summary>
-    ''' Copies from the application's lyrFiles folder to the lyrFiles folder beside the map
-    ''' document. Because of the rule in copyFiles, existing files there are overwritten
-    ''' whenever that folder already exists.
+    ''' Copies the files matching pattern (all when empty) from the application's lyrFiles folder
+    ''' to the lyrFiles folder beside the map document. Because of the rule in copyFiles, existing
+    ''' files there are overwritten whenever that folder already exists.
     ''' </summary>
     Public Shared Sub copyLayerFiles(Optional ByVal srcLocation As String = "", _
                   Optional ByVal targetLocation As String = "", _
@@ -339,7 +339,7 @@ Public Class ApConfig
                   Optional ByVal bOverwrite As Boolean = False)
         If srcLocation = "" Then srcLocation = ApConfig.getAppPath() & lyrFilePathWBS
         If targetLocation = "" Then targetLocation = apProgMgr.pUtils.GetMxdPath(apProgMgr.pApp) & lyrFilePathWBS
-        copyFiles(srcLocation, targetLocation, "*.*", False)
+        copyFiles(srcLocation, targetLocation, pattern, bOverwrite)
     End Sub
     Public Function getMXDPath() As String
         Return apProgMgr.pUtils.GetMxdPath(apProgMgr.pApp)

@@ -84,14 +84,14 @@ Public Class ApNFunctions : Inherits ApFunctions
                 "='" & _
                 FunctionConfigName & ApNConfig.K_AttrEnd
             pXElemC = pProgMgr.pXMLMgr.GetNodeByName(sfxmlConfig, Nothing)
-            ' The parent is the ApFunctionDatasets list, which receives ActiveNode =
-            ' FunctionConfigName.
-            pTNode = pXElemC.parentNode
             pXElemFC = pProgMgr.GetMapViewsNode(AppNodeT)
             If pXElemFC IsNot Nothing Then
                 pXNodesFC = pXElemFC.childNodes()
             End If
             If pXElemC Is Nothing = False Then
+                ' The parent is the ApFunctionDatasets list, which receives ActiveNode =
+                ' FunctionConfigName.
+                pTNode = pXElemC.parentNode
                 pXNodeDs = pXElemC.childNodes
                 If pXNodeDs Is Nothing = False Then
                     If pXNodeDs.length > 0 Then

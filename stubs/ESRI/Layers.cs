@@ -99,8 +99,8 @@ namespace ESRI.ArcGIS.Carto
         public ISpatialReference SpatialReference => (featureClass as IGeoDataset)?.SpatialReference;
     }
 
-    /// <summary>A raster layer over a raster dataset.</summary>
-    public class RasterLayerClass : IRasterLayer, IGeoDataset
+    /// <summary>A raster layer over a raster dataset; as IDataset it gives that dataset's name and workspace.</summary>
+    public class RasterLayerClass : IRasterLayer, IGeoDataset, IDataset
     {
         IRasterDataset dataset;
         string name;
@@ -109,5 +109,8 @@ namespace ESRI.ArcGIS.Carto
         public bool Valid => dataset != null;
         public IEnvelope Extent => (dataset as IGeoDataset)?.Extent ?? new EnvelopeClass();
         public ISpatialReference SpatialReference => (dataset as IGeoDataset)?.SpatialReference;
+        string IDataset.Name => (dataset as IDataset)?.Name;
+        IWorkspace IDataset.Workspace => (dataset as IDataset)?.Workspace;
+        void IDataset.Delete() => (dataset as IDataset)?.Delete();
     }
 }

@@ -162,6 +162,7 @@ namespace ESRI.ArcGIS.Geodatabase
     internal sealed class FieldSet : IFields, IFieldsEdit
     {
         internal readonly List<FieldDef> List = new List<FieldDef>();
+        internal TableData Owner;   // whose .dbf loses a deleted field's column
         public int FieldCount => List.Count;
         public IField Field(int index) => List[index];
         public int FindField(string name) => List.FindIndex(f => string.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase));
@@ -173,6 +174,7 @@ namespace ESRI.ArcGIS.Geodatabase
             if (List[i].Type == esriFieldType.esriFieldTypeOID || List[i].Type == esriFieldType.esriFieldTypeGeometry)
                 throw new COMException("The OID and Shape fields cannot be deleted.", unchecked((int)0x80040653));
             List.RemoveAt(i);
+            Owner.DropDbfColumn(field.Name);
         }
     }
 
@@ -218,7 +220,7 @@ namespace ESRI.ArcGIS.Geodatabase
 
         internal TableData(string file, IWorkspace workspace)
         {
-            File = file; ws = workspace; Stamp = System.IO.File.GetLastWriteTimeUtc(file);
+            File = file; ws = workspace; Stamp = System.IO.File.GetLastWriteTimeUtc(file); FieldList.Owner = this;
             if (GetType() == typeof(TableData))
             {
                 FieldList.List.Add(new FieldDef("OID", esriFieldType.esriFieldTypeOID, 0));
@@ -300,6 +302,27 @@ namespace ESRI.ArcGIS.Geodatabase
                 if (numeric && !(v is string)) return Convert.ToDouble(v, CultureInfo.InvariantCulture) == num;
                 return string.Equals(Convert.ToString(v, CultureInfo.InvariantCulture), value, StringComparison.Ordinal);
             });
+        }
+
+        /// <summary>Rewrites the .dbf without the column name; the other columns and all records keep their values.</summary>
+        internal void DropDbfColumn(string name)
+        {
+            string dbf = System.IO.Path.ChangeExtension(File, ".dbf");
+            var records = new List<object[]>();
+            NetTopologySuite.IO.Esri.Dbf.Fields.DbfField[] keep;
+            System.Text.Encoding encoding;
+            using (var r = new DbfReader(dbf, null))
+            {
+                keep = r.Fields.Where(f => !string.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase)).ToArray();
+                encoding = r.Encoding;
+                while (r.Read(out bool deleted)) records.Add(keep.Select(f => f.Value).ToArray());
+            }
+            using (var w = new DbfWriter(dbf, keep, encoding))
+                foreach (var values in records)
+                {
+                    for (int i = 0; i < keep.Length; i++) keep[i].Value = values[i];
+                    w.Write();
+                }
         }
 
         /// <summary>Deletes the dataset's files and forgets it in its workspace.</summary>

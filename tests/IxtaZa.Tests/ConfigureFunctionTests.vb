@@ -55,7 +55,7 @@ Public Class ConfigureFunctionTests
             StringAssert.StartsWith("Function Configurations:", d.Seen(1))
         End Using
         ' The active configuration and the map level are preselected.
-        CollectionAssert.AreEqual(New String() {"HydroConfig: HydroConfig, ArcHydro, FloodReports",
+        CollectionAssert.AreEqual(New String() {"HydroConfig: HydroConfig, Watersheds, FloodReports",
             "DFHARBB-Application: DFHARBB-Application", "Streams: Streams, Streams and gauges",
             "Map: Application, Map, Both Application and Map"}, shown)
         Assert.AreEqual("250", MinLength("Layers"))
@@ -102,9 +102,9 @@ Public Class ConfigureFunctionTests
             cmd.OnClick()
             Assert.AreEqual(2, d.Seen.Count)
         End Using
-        ' ArcHydro has no configurations: the lists are disabled and OK only closes the form.
+        ' Watersheds has no configurations: the lists are disabled and OK only closes the form.
         Using d As New Dialogs(Sub(f)
-                                   Combo(f, "cboApplications").SelectedItem = "ArcHydro"
+                                   Combo(f, "cboApplications").SelectedItem = "Watersheds"
                                    bEnabled = Combo(f, "cboFunctions").Enabled OrElse Combo(f, "cboConfigs").Enabled
                                    Dialogs.Click("OK")(f)
                                End Sub)
@@ -112,6 +112,17 @@ Public Class ConfigureFunctionTests
             Assert.AreEqual(1, d.Seen.Count)
         End Using
         Assert.IsFalse(bEnabled)
+        ' A function group without configurations: OK copies nothing and shows no error.
+        Dim doc As New Xml.XmlDocument
+        doc.LoadXml("<ApFunctionConfig TagName='Empty'><ApFunctionDatasets/></ApFunctionConfig>")
+        ApConfig.apProgMgr.pXMLMgr.GetNodeByName(HydroConfig & "ProgParams/ApFunctionConfigs").appendChild(MSXML2.DomNode.Wrap(doc.DocumentElement))
+        Using d As New Dialogs(Sub(f)
+                                   Combo(f, "cboFunctions").SelectedItem = "Empty"
+                                   Dialogs.Click("OK")(f)
+                               End Sub)
+            cmd.OnClick()
+            Assert.AreEqual(1, d.Seen.Count, String.Join(" | ", d.Seen))
+        End Using
         Assert.AreEqual("100", MinLength(""))
         Assert.AreEqual("100", MinLength("Layers"))
         Assert.AreEqual("Streams", ActiveNode(Datasets))

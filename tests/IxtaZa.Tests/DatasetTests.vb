@@ -14,7 +14,8 @@ Public Class DatasetTests
     <Test>
     Public Sub DeletesFieldsByNameOrGivenField()
         Dim cfg = DataConfig.Make()
-        Dim fc = OpenCopy("Streams", "s", "")
+        Dim sFolder As String = ""
+        Dim fc = OpenCopy("Streams", "s", sFolder)
         Assert.IsTrue(cfg.deleteField(fc, "type"))
         Assert.AreEqual(-1, fc.FindField("TYPE"))
         Assert.IsFalse(cfg.deleteField(fc, "NOSUCH"))
@@ -23,6 +24,13 @@ Public Class DatasetTests
         Assert.AreEqual(-1, fc.FindField("NAME"))
         Assert.IsFalse(cfg.deleteField(fc, "FID"), "the OID field cannot go")
         Assert.AreEqual(3, fc.Fields.FieldCount)
+        ' the .dbf on disk lost the two columns; the records keep their values
+        Dim sCopy As String = Session.NewFolder("dbf")
+        File.Copy(Path.Combine(sFolder, "s.dbf"), Path.Combine(sCopy, "t.dbf"))
+        Dim t = CType(ApConfig.apProgMgr.pUtils.OpenVectorWorkSpace(sCopy, 0), IFeatureWorkspace).OpenTable("t")
+        Assert.AreEqual({"2", "LENGTH_KM"}, {CStr(t.Fields.FieldCount), t.Fields.Field(1).Name})
+        Assert.AreEqual(fc.Search(Nothing, False).NextRow.Value(2), t.Search(Nothing, False).NextRow.Value(1))
+        Assert.AreEqual(fc.FeatureCount(Nothing), t.RowCount(Nothing))
     End Sub
 
     <Test>

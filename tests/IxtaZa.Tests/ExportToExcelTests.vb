@@ -190,8 +190,8 @@ Public Class ExportToExcelTests
         Dim sConfig As String = ApConfig.configNodeName
         Dim d As Dialogs
         Try
-            ' ArcHydro configures no ExportToExcel
-            ApConfig.configNodeName = "ArcHydro"
+            ' Watersheds configures no ExportToExcel
+            ApConfig.configNodeName = "Watersheds"
             d = New Dialogs(Dialogs.Choose("Gauges"))
             Using d
                 Session.Command(Of ApNExportToExcel)().OnClick()

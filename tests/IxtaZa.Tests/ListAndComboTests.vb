@@ -108,7 +108,7 @@ Public Class ListAndComboTests
     <Test>
     Public Sub GetApplicationNamesListsTheApplicationsInOrderOrNoneWithoutAManager()
         Session.Command(Of ApNResetTargets)()
-        CollectionAssert.AreEqual(New String() {"HydroConfig", "ArcHydro", "FloodReports"}, ApConfig.GetApplicationNames())
+        CollectionAssert.AreEqual(New String() {"HydroConfig", "Watersheds", "FloodReports"}, ApConfig.GetApplicationNames())
         Dim pMgr As ApFramework9.ApProgWorkMgr = ApConfig.apProgMgr
         Try
             ApConfig.apProgMgr = Nothing

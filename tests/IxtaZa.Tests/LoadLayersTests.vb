@@ -97,12 +97,24 @@ Public Class LoadLayersTests
             Assert.AreEqual("dem", pMap.Layer(2).Name)
             Assert.AreEqual("01020304", Param("DATAHUC"))
             Assert.IsTrue(File.Exists(Path.Combine(sDocLyr, "Basins.lyr")), "copied beside the document")
+            ' the grid and the river are found again in the map: no dialog, nothing added
+            Using d As New Dialogs()
+                Assert.IsTrue(cfg.loadLayers(pMap, ApLayersNode("<ApLayer Name='dem'/><ApLayer Name='rivers'/>"), "", "DrainageLines", "DATAHUC", sMsg))
+                Assert.AreEqual(0, d.Seen.Count)
+            End Using
+            Assert.AreEqual(3, pMap.LayerCount)
+            ' copyLayerFiles copies only what the pattern matches
+            File.WriteAllText(Path.Combine(sAppLyr, "notes.txt"), "")
+            Dim sTarget As String = Session.NewFolder("lyrcopy")
+            ApConfig.copyLayerFiles(sAppLyr, sTarget, "*.lyr", False)
+            CollectionAssert.AreEquivalent({"Basins.lyr", "rivers.lyr"}, Directory.GetFiles(sTarget).Select(Function(f) Path.GetFileName(f)))
         Finally
             Dim n = ApConfig.apProgMgr.GetFunctionParamNode("HydroConfig", "DrainageLines", "DATAHUC", "")
             If n IsNot Nothing Then n.parentNode.removeChild(n)
             For Each sDir In {sAppLyr, sDocLyr}
                 File.Delete(Path.Combine(sDir, "rivers.lyr"))
                 File.Delete(Path.Combine(sDir, "Basins.lyr"))
+                File.Delete(Path.Combine(sDir, "notes.txt"))
             Next
         End Try
     End Sub

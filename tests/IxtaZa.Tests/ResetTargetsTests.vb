@@ -22,10 +22,10 @@ Public Class ResetTargetsTests
         Next
     End Sub
 
-    ''' <summary>The command (the configuration loaded), ArcHydro and FloodReports given other locations.</summary>
+    ''' <summary>The command (the configuration loaded), Watersheds and FloodReports given other locations.</summary>
     Private Shared Function CommandAndOtherLocations() As ApNResetTargets
         Dim cmd As ApNResetTargets = Session.Command(Of ApNResetTargets)()
-        For Each sApp In New String() {"ArcHydro", "FloodReports"}
+        For Each sApp In New String() {"Watersheds", "FloodReports"}
             ApConfig.apProgMgr.SetVectorLocation(sApp, "E:\" & sApp & "\Vector", "")
             ApConfig.apProgMgr.SetRasterLocation(sApp, "E:\" & sApp & "\Raster", "")
             ApConfig.apProgMgr.SetTimeSeriesLocation(sApp, "E:\" & sApp & "\TimeSeries", "")
@@ -36,7 +36,7 @@ Public Class ResetTargetsTests
     <Test>
     Public Sub OneApplicationThenAllApplicationsAreReset()
         Dim cmd As ApNResetTargets = CommandAndOtherLocations()
-        Dim apps() As String = {"HydroConfig", "ArcHydro", "FloodReports", "All Applications"}
+        Dim apps() As String = {"HydroConfig", "Watersheds", "FloodReports", "All Applications"}
         Dim shown As New List(Of String), pre As New List(Of Integer)
         Using d As New Dialogs(ListAndComboTests.ListAnswer(shown, pre, "FloodReports"), Dialogs.Click("OK"))
             cmd.OnClick()
@@ -47,7 +47,7 @@ Public Class ResetTargetsTests
         AssertReset("FloodReports")
         Assert.AreEqual("D:\HydroData\Vector", Location("HydroConfig", "VectorLocation"))
         Assert.IsNull(Location("HydroConfig", "VectorLocation", "Layers"))
-        Assert.AreEqual("E:\ArcHydro\Raster", Location("ArcHydro", "RasterLocation"))
+        Assert.AreEqual("E:\Watersheds\Raster", Location("Watersheds", "RasterLocation"))
         ' The list is made afresh, the last choice preselected.
         shown.Clear()
         Using d As New Dialogs(ListAndComboTests.ListAnswer(shown, pre, "All Applications"), Dialogs.Click("OK"))
@@ -76,7 +76,7 @@ Public Class ResetTargetsTests
         End Using
         Assert.AreEqual("D:\HydroData\Vector", Location("HydroConfig", "VectorLocation"))
         Assert.IsNull(Location("HydroConfig", "VectorLocation", "Layers"))
-        Assert.AreEqual("E:\ArcHydro\Vector", Location("ArcHydro", "VectorLocation"))
+        Assert.AreEqual("E:\Watersheds\Vector", Location("Watersheds", "VectorLocation"))
     End Sub
 
     <Test>
@@ -84,12 +84,12 @@ Public Class ResetTargetsTests
         CommandAndOtherLocations()
         ' No manager: the user is told.
         Using d As New Dialogs(Dialogs.Click("OK"))
-            ApNFunctions.ResetDefaultLocation(Session.App, Nothing, "ArcHydro")
+            ApNFunctions.ResetDefaultLocation(Session.App, Nothing, "Watersheds")
             StringAssert.StartsWith("Reset Target Locations:", d.Seen(0))
         End Using
         ' No name: HydroConfig.
         ApNFunctions.ResetDefaultLocation(Session.App, ApConfig.apProgMgr, "")
         AssertReset("HydroConfig")
-        Assert.AreEqual("E:\ArcHydro\Vector", Location("ArcHydro", "VectorLocation"))
+        Assert.AreEqual("E:\Watersheds\Vector", Location("Watersheds", "VectorLocation"))
     End Sub
 End Class
