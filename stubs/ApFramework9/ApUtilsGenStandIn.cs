@@ -51,18 +51,17 @@ namespace ApFramework9
             return "";
         }
 
-        static string DatasetName(ILayer layer) => ((layer as IFeatureLayer)?.FeatureClass as IDataset ?? layer as IDataset)?.Name;
+        static IDataset Dataset(ILayer layer) => (layer as IFeatureLayer)?.FeatureClass as IDataset ?? layer as IDataset;
 
         /// <summary>The first layer whose dataset has that name (and lies in WorkspacePath when one is given).</summary>
         public ILayer GetpLayerByDatasetName(ref IMap pMap, ref string sDataSetNameIn, string WorkspacePath = "")
         {
             for (int i = 0; pMap != null && i < pMap.LayerCount; i++)
             {
-                ILayer layer = pMap.Layer(i);
-                if (!Same(DatasetName(layer), sDataSetNameIn)) continue;
-                IWorkspace ws = ((layer as IFeatureLayer)?.FeatureClass as IDataset ?? layer as IDataset)?.Workspace;
-                if (string.IsNullOrEmpty(WorkspacePath) || Same(ws?.PathName?.TrimEnd('\\', '/'), WorkspacePath.TrimEnd('\\', '/')))
-                    return layer;
+                IDataset ds = Dataset(pMap.Layer(i));
+                if (!Same(ds?.Name, sDataSetNameIn)) continue;
+                if (string.IsNullOrEmpty(WorkspacePath) || Same(ds.Workspace?.PathName?.TrimEnd('\\', '/'), WorkspacePath.TrimEnd('\\', '/')))
+                    return pMap.Layer(i);
             }
             return null;
         }
