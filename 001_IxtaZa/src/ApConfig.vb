@@ -847,8 +847,7 @@ L1:         '
             ' left by an earlier pass.
             pTopoOp.IsKnownSimple = False
             pTopoOp.Simplify()
-            ' Restores the original units. If the first Simplify throws, this line is never
-            ' reached and the reference keeps the divided units.
+            ' Restores the original units; the Catch restores them when the first Simplify throws.
             If nFactor <> 0 Then pSpatialRef.SetFalseOriginAndUnits(dFalseX, dFalseY, dUnits)
             pTopoOp.IsKnownSimple = False
             pTopoOp.Simplify()
@@ -856,6 +855,7 @@ L1:         '
             pTopoOp.Simplify()
             SimplifyGeometry = pTopoOp
         Catch ex As Exception
+            If dNewUnits <> 0 Then pSpatialRef.SetFalseOriginAndUnits(dFalseX, dFalseY, dUnits)
             SimplifyGeometry = Nothing
         End Try
     End Function
@@ -932,7 +932,7 @@ L1:         '
                 If iField >= 0 Then pField = pFields.Field(iField)
             End If
             If Not pField Is Nothing Then
-                pFieldsEdit.DeleteField(pField)
+                pFC.DeleteField(pField)
                 deleteField = True
             Else
                 deleteField = False
@@ -952,7 +952,7 @@ L1:         '
                                ByVal apFunctionName As String, ByVal sLocationNodeName As String, _
                                ByRef sMsg As String, Optional ByVal bRefreshMap As Boolean = True) As Boolean
         Dim apLayers As ApFramework9.ApLayers
-        Dim bAllFound As Boolean
+        Dim bAllFound As Boolean = True
         Dim pApLayer As ApFramework9.ApLayer
         Dim bOk As Boolean
         Dim pFolderDlg As FolderBrowserDialog
@@ -1086,7 +1086,7 @@ L1:         '
                 ' be set, the node is created and inserted.
                 bOk = apProgMgr.SetFunctionParam(sConfigNodeNameIn, apFunctionName, sLocationNodeName, sHUC, "")
                 If Not bOk Then
-                    pNode = apProgMgr.GetFunctionNode(configNodeName, apFunctionName, "")
+                    pNode = apProgMgr.GetFunctionNode(sConfigNodeNameIn, apFunctionName, "")
                     pLocNode = apProgMgr.pXMLMgr.CreateNode(sLocationNodeName, Nothing, MSXML2.tagDOMNodeType.NODE_ELEMENT, Nothing)
                     pLocNode.text = sHUC
                     apProgMgr.pXMLMgr.InsertNodeUnder(pNode, pLocNode, True)

@@ -541,8 +541,7 @@ Public Class ApFunctions
                             pRasterDst1a = CType(pRasterExtractOp.Polygon(pRaster, pPolygonBufferd, True), IRaster)
 
 
-                            pRasterDst2 = pRasCondOp.Con(pRasterMathOp.IsNull(pRasterDst2), pRasterDst1a)
-                            pRasterDst1 = pRasCondOp.Con(pRasterMathOp.IsNull(pRasterDst2), pRasterDst1a)
+                            pRasterDst1 = pRasCondOp.Con(pRasterMathOp.IsNull(pRasterDst2), pRasterDst1a, pRasterDst2)
                         Else
                             pRasterDst1 = pRasCondOp.Con(pRasterMathOp.IsNull(pRasterDst1), pRasterDst2, pRasterDst1)
                         End If
@@ -634,7 +633,7 @@ Public Class ApFunctions
         End Try
     End Function
 
-    Public Shared Function GetDatasetZFactor(ByVal pDataset As IGeoDataset, ByRef zFactor As Double, Optional ByVal sZUnitMsg As String = "") As Boolean
+    Public Shared Function GetDatasetZFactor(ByVal pDataset As IGeoDataset, ByRef zFactor As Double, Optional ByRef sZUnitMsg As String = "") As Boolean
         ' {process}: read Z-factor of given dataset (raster or feature class)
         '========================================================================
         Dim pLinearUnit As ILinearUnit

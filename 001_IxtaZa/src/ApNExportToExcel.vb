@@ -164,6 +164,7 @@ Public Class ApNExportToExcel
                 ApNFunctions.ExportApLayers2Excel(aLayers, htParameters)
             End If
         Catch ex As Exception
+            ApConfigG.ShowMsg("ApNExportToExcel.Click: " & ex.ToString, MsgBoxStyle.OkOnly, "")
         Finally
         End Try
     End Sub
@@ -177,7 +178,7 @@ Public Class ApNExportToExcel
 
     ''' <summary>
     ''' Replaces cApLayers with the layers found in the current map. Returns 0 on success, 2 on any
-    ''' error.
+    ''' error, whose description is shown.
     ''' </summary>
     Private Function FindLayers(ByRef cApLayers As ApFramework9.ApLayers) As Integer
         FindLayers = 0
@@ -214,7 +215,8 @@ Public Class ApNExportToExcel
                 If Not (lError Is Nothing) Then
                     Throw New ApplicationException(lError.Description)
                 Else
-                    ' Thrown only to reach the catch below, which sets the result to 2.
+                    ' Thrown only to reach the catch below, which sets the result to 2 and
+                    ' shows no message for it.
                     Throw New ApplicationException("")
                 End If
             End If
@@ -222,6 +224,7 @@ Public Class ApNExportToExcel
 
         Catch ex As Exception
             FindLayers = 2
+            If ex.Message <> "" Then ApConfigG.ShowMsg(ex.Message, MsgBoxStyle.OkOnly, m_caption)
 
         Finally
 

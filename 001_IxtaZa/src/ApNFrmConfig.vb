@@ -188,9 +188,9 @@ Err_Handler:
                     Next i
                     If cboFunctions.Items.Count > 0 Then
                         bLoading = False
-                        ' The function is preselected only when init received a function name;
-                        ' otherwise the first function is taken.
-                        If sFunctionName <> "" Then
+                        ' The active function, or else the one init received, is preselected;
+                        ' with neither the first function is taken.
+                        If sActiveNode <> "" Then
                             ApFunctions.cboSetText(cboFunctions, sActiveNode, False, False, False)
                         Else
                             cboFunctions.SelectedIndex = 0

@@ -94,6 +94,7 @@ Public Class ApNFunctionConfig
             ApConfigG.ShowMsg("ApNFunctionConfig.Click: " & ex.ToString, MsgBoxStyle.OkOnly, "")
         Finally
             'close and release dialog
+            If Not frmConfig Is Nothing Then frmConfig.Dispose()
             frmConfig = Nothing
         End Try
 

@@ -796,8 +796,9 @@ Public Class ApNFunctions : Inherits ApFunctions
     End Function
     ''' <summary>
     ''' Calls the vector, raster and time-series location setters for one configuration, or for each
-    ''' name in arAppNodes when sConfigName is "All Applications". The application-level entry is
-    ''' set first, then one entry per map in the document. An empty name means "HydroConfig".
+    ''' name in arAppNodes (by default every application) when sConfigName is "All Applications".
+    ''' The application-level entry is set first, then one entry per map in the document. An empty
+    ''' name means "HydroConfig".
     ''' </summary>
     Public Shared Sub ResetDefaultLocation(ByVal pApp As IApplication, ByVal pApProgMgr As ApFramework9.ApProgWorkMgr, _
                                            Optional ByVal sConfigName As String = "All Applications", _
@@ -812,8 +813,9 @@ Public Class ApNFunctions : Inherits ApFunctions
             If pApProgMgr Is Nothing = False Then
                 Agent = pApProgMgr.GetResString(ApFramework9.ApKeyConstants.K_LOCATIONFOLDER)
                 If sConfigName.Equals("All Applications") Then
-                    ' arAppNodes must be given with "All Applications"; otherwise the exception is
-                    ' swallowed and nothing is set. Any failure stops the rest silently.
+                    ' Without arAppNodes every application of the configuration is reset. Any
+                    ' failure stops the rest silently.
+                    If arAppNodes Is Nothing Then arAppNodes = ApConfig.GetApplicationNames
                     For nElem = 0 To arAppNodes.Count - 1
                         sConfigName = arAppNodes.Item(nElem)
                         pApProgMgr.SetVectorLocation(sConfigName, Agent, "")

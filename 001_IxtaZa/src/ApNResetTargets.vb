@@ -32,8 +32,8 @@ Imports Microsoft.VisualBasic
         Dim al As ArrayList
         Try
             al = ApConfig.GetApplicationNames
-            ' With two or fewer application names nothing happens and no message is shown.
-            If al.Count > 2 Then
+            ' With no application names nothing happens and no message is shown.
+            If al.Count > 0 Then
                 al.Add("All Applications")
                 Dim sApp As String = ApNFunctions.GetInputFromList(al, "Select an application to reset target locations", m_app, sLastConfig)
                 ' A blank choice skips the reset and leaves sLastConfig unchanged.

@@ -57,7 +57,7 @@ namespace ESRI.ArcGIS.Geodatabase
         int FindField(string name);
         int FindFieldByAliasName(string name);
     }
-    public interface IFieldsEdit { void DeleteField(IField field); }
+    public interface IFieldsEdit { }
     public interface IRow { int OID { get; } object Value(int index); }
     public interface IFeature : IRow { IGeometry Shape { get; } }
     public interface ICursor { IFields Fields { get; } IRow NextRow(); }
@@ -84,6 +84,7 @@ namespace ESRI.ArcGIS.Geodatabase
         IFeatureDataset FeatureDataset { get; }
         int FeatureCount(IQueryFilter queryFilter);
         IFeatureCursor Search(IQueryFilter queryFilter, bool recycling);
+        void DeleteField(IField field);
     }
     public interface IFeatureDataset { IEnumDataset Subsets { get; } }
     public interface IGeoDataset { IEnvelope Extent { get; } ISpatialReference SpatialReference { get; } }

@@ -162,20 +162,10 @@ namespace ESRI.ArcGIS.Geodatabase
     internal sealed class FieldSet : IFields, IFieldsEdit
     {
         internal readonly List<FieldDef> List = new List<FieldDef>();
-        internal TableData Owner;   // whose .dbf loses a deleted field's column
         public int FieldCount => List.Count;
         public IField Field(int index) => List[index];
         public int FindField(string name) => List.FindIndex(f => string.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase));
         public int FindFieldByAliasName(string name) => List.FindIndex(f => string.Equals(f.AliasName, name, StringComparison.OrdinalIgnoreCase));
-        public void DeleteField(IField field)
-        {
-            int i = List.IndexOf(field as FieldDef);
-            if (i < 0) throw new COMException("The field is not in this table.", unchecked((int)0x80040655));
-            if (List[i].Type == esriFieldType.esriFieldTypeOID || List[i].Type == esriFieldType.esriFieldTypeGeometry)
-                throw new COMException("The OID and Shape fields cannot be deleted.", unchecked((int)0x80040653));
-            List.RemoveAt(i);
-            Owner.DropDbfColumn(field.Name);
-        }
     }
 
     internal class RowData : IRow
@@ -220,7 +210,7 @@ namespace ESRI.ArcGIS.Geodatabase
 
         internal TableData(string file, IWorkspace workspace)
         {
-            File = file; ws = workspace; Stamp = System.IO.File.GetLastWriteTimeUtc(file); FieldList.Owner = this;
+            File = file; ws = workspace; Stamp = System.IO.File.GetLastWriteTimeUtc(file);
             if (GetType() == typeof(TableData))
             {
                 FieldList.List.Add(new FieldDef("OID", esriFieldType.esriFieldTypeOID, 0));
@@ -304,9 +294,17 @@ namespace ESRI.ArcGIS.Geodatabase
             });
         }
 
-        /// <summary>Rewrites the .dbf without the column name; the other columns and all records keep their values.</summary>
-        internal void DropDbfColumn(string name)
+        /// <summary>Removes the field and rewrites the .dbf without its column; the other columns and all records
+        /// keep their values.</summary>
+        public void DeleteField(IField field)
         {
+            var list = FieldList.List;
+            int at = list.IndexOf(field as FieldDef);
+            if (at < 0) throw new COMException("The field is not in this table.", unchecked((int)0x80040655));
+            if (list[at].Type == esriFieldType.esriFieldTypeOID || list[at].Type == esriFieldType.esriFieldTypeGeometry)
+                throw new COMException("The OID and Shape fields cannot be deleted.", unchecked((int)0x80040653));
+            list.RemoveAt(at);
+            string name = field.Name;
             string dbf = System.IO.Path.ChangeExtension(File, ".dbf");
             var records = new List<object[]>();
             NetTopologySuite.IO.Esri.Dbf.Fields.DbfField[] keep;

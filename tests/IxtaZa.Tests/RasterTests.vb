@@ -40,9 +40,10 @@ Public Class RasterTests
         DataConfig.Make()
         Dim grid = OpenGrid()
         AssertKept(ApFunctions.extractByPolygon(grid, Poly(Square(20, 20, 30))), Function(x, y) x > 20 And x < 50 And y > 20 And y < 50, 9)
-        ' 60 x 60 exterior with a 20 x 20 hole, and a second 20 x 20 exterior
+        ' 60 x 60 exterior with a 20 x 20 hole, and a second 20 x 20 exterior: the longest ring is
+        ' extracted with a buffer of 2 x sqrt(400) = 40 (over the floor of one cell), the hole stays out
         Dim p = Poly(Square(0, 0, 60), Square(20, 20, 20, True), Square(70, 70, 20))
-        AssertKept(ApFunctions.extractByPolygon(grid, p), Function(x, y) (x < 60 And y < 60 And _
-            Not (x > 20 And x < 40 And y > 20 And y < 40)) Or (x > 70 And x < 90 And y > 70 And y < 90), 36)
+        AssertKept(ApFunctions.extractByPolygon(grid, p, 1), Function(x, y) Math.Max(0, x - 60) ^ 2 + Math.Max(0, y - 60) ^ 2 < 1600 And _
+            Not (x > 20 And x < 40 And y > 20 And y < 40), 93)
     End Sub
 End Class

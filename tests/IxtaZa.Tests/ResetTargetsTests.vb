@@ -61,21 +61,22 @@ Public Class ResetTargetsTests
     End Sub
 
     <Test>
-    Public Sub NothingIsResetOnCancelOrWithTwoApplications()
+    Public Sub NothingIsResetOnCancelAndTwoApplicationsAreOfferedToo()
         Dim cmd As ApNResetTargets = CommandAndOtherLocations()
         Using d As New Dialogs(Dialogs.Click("Cancel"))
             cmd.OnClick()
             Assert.AreEqual(1, d.Seen.Count, "no message")
         End Using
-        ' Two applications: no list and no message.
+        Assert.AreEqual("D:\HydroData\Vector", Location("HydroConfig", "VectorLocation"))
+        Assert.IsNull(Location("HydroConfig", "VectorLocation", "Layers"))
+        ' Two applications: the list and the reset as with three.
         Dim pFlood As MSXML2.IXMLDOMNode = ApConfig.apProgMgr.pXMLMgr.GetNodeByName("ApApplications/FloodReports")
         pFlood.parentNode.removeChild(pFlood)
         Using d As New Dialogs(Dialogs.Choose("HydroConfig"), Dialogs.Click("OK"))
             cmd.OnClick()
-            Assert.AreEqual(0, d.Seen.Count)
+            Assert.AreEqual(2, d.Seen.Count)
         End Using
-        Assert.AreEqual("D:\HydroData\Vector", Location("HydroConfig", "VectorLocation"))
-        Assert.IsNull(Location("HydroConfig", "VectorLocation", "Layers"))
+        AssertReset("HydroConfig")
         Assert.AreEqual("E:\Watersheds\Vector", Location("Watersheds", "VectorLocation"))
     End Sub
 
