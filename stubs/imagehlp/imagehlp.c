@@ -1,6 +1,6 @@
 /* Stand-in for the Windows IMAGEHLP.DLL: MakeSureDirectoryPathExists, which ApConfig declares
    and ExportCursor2Excel calls before SaveAs. Mono loads this library for "IMAGEHLP.DLL"
-   (see 001_IxtaZa/src/IxtaZa.dll.config). It creates every folder of the path up to its last
+   (see IxtaZa/IxtaZa.dll.config). It creates every folder of the path up to its last
    separator; backslashes count as separators. Returns 1 on success, 0 on failure. */
 #include <errno.h>
 #include <stdlib.h>
