@@ -270,7 +270,6 @@ Public Class ApFunctions
             ' With dSearchTol 0 the test is exact coincidence with the first point. A positive
             ' value tests against a buffer circle of that radius.
             If dSearchTol > 0 Then
-                pOper = CType(fPoint, ITopologicalOperator)
                 pGeom = pOper.Buffer(dSearchTol)
                 pOper = CType(pGeom, ITopologicalOperator)
             End If
@@ -395,7 +394,7 @@ Public Class ApFunctions
                     End If
                 Next
 
-                '38 all rings not largest ring is interior
+                ' all rings not largest ring is interior
                 For i = pGeomColl.GeometryCount - 1 To 0 Step -1
                     pRing = CType(pGeomColl.Geometry(i), IRing)
                     tlength = pRing.Length
@@ -426,7 +425,7 @@ Public Class ApFunctions
                 For i = pGeomColl.GeometryCount - 1 To 0 Step -1
                     pRing = CType(pGeomColl.Geometry(i), IRing)
                     If Not (i = maxPointIndex) Then
-                        '290 Exterior Ring
+                        ' Exterior Ring
                         pPolygon1 = New PolygonClass
                         pPointColl0 = CType(pPolygon1, IPointCollection)
                         pPointColl1 = CType(pRing, IPointCollection)
@@ -497,7 +496,7 @@ Public Class ApFunctions
                 pRasCondOp = New RasterConditionalOp
                 ' A negative distance becomes 5 cells. Zero is kept, which sets the floor to 0.
                 If (nBufferDist < 0) Then nBufferDist = 5
-                '4 calculate tolerance distance: nBufferDist times average cell size
+                ' calculate tolerance distance: nBufferDist times average cell size
                 pRasterProps = CType(pRaster, IRasterProps)
                 ' Only the X cell size is read, so for non-square cells the floor follows the cell
                 ' width.
@@ -665,7 +664,7 @@ Public Class ApFunctions
             GetDatasetZFactor = False
         Finally
             Try
-                If (ApConfig.apProgMgr.iProgDebug And -1) <> 0 Then Call ApConfigG.write2Log("ApFunctions.GetDatasetZFactor: ", True, tickStart)
+                If (ApConfig.apProgMgr.iProgDebug <> 0) Then Call ApConfigG.write2Log("ApFunctions.GetDatasetZFactor: ", True, tickStart)
 
             Catch ex As System.Exception
             End Try
@@ -689,7 +688,7 @@ Public Class ApFunctions
         ' iBase is clamped to 0..51, so tmpValue runs from 255 down to 0 in steps of 5. Example:
         ' iBase 4 gives 235, and 4 Mod 3 = 1 puts it on green. iBase 51 gives black.
         tmpValue = BMAX - (iBase * BSTEP)
-        Select Case CInt(iBase Mod 3)
+        Select Case iBase Mod 3
             Case 0 ' red
                 pRGBColor = pUtils.GetRGBColor(tmpValue, 0, 0)
             Case 1 '  green

@@ -119,7 +119,7 @@ Public Class ApNExportToExcel
                     ' it for the caption fallback below.
                     s = .GetFunctionParam(m_ConfigNodeName, "ExportToExcel", .GetResString(ApFramework9.ApKeyConstants.strHelpTopicParam), "")
                 End With
-                '2Add Help topic info
+                ' Add Help topic info
                 If s = "" Then s = m_caption
                 ' Kept in a field because FindLayers passes it on in its lookup collection.
                 m_helpTopic = s
@@ -143,8 +143,8 @@ Public Class ApNExportToExcel
                 End With
             End If
 
-            '7. Do for all found catalogs
-            '7.1. Set ForInput=True to use in-Excel Catalogs for updates
+            ' Do for all found catalogs
+            ' Set ForInput=True to use in-Excel Catalogs for updates
             For Each pApLayer In aLayers
                 pApLayer.ForInput = True
                 For Each aField In pApLayer.Fields
@@ -153,12 +153,12 @@ Public Class ApNExportToExcel
                     aField.Required = False
                 Next
             Next pApLayer
-            '7.2 Save updated catalogs if required
+            ' Save updated catalogs if required
             lRes = FindLayers(aLayers)
             ' FindLayers returns 0 on success and 2 on any failure, so export runs only after a
             ' successful lookup has replaced aLayers.
             If lRes Then
-                '7.3 Else if no existing layer found at current -> export
+                ' Else if no existing layer found at current -> export
             Else
                 ' htParameters is Nothing here when no function node was found.
                 ApNFunctions.ExportApLayers2Excel(aLayers, htParameters)
@@ -189,7 +189,7 @@ Public Class ApNExportToExcel
             Dim lDebug As Integer = IIf(aProg.iProgDebug = 0, 0, 1)
             Dim pMap As IMap
 
-            ''4. Create collection wdColl for info used to find layers
+            ' Create collection wdColl for info used to find layers
 
             Dim wdColl As New ApFramework9.dCollection
             ' Values are keyed by resource strings that GetApLayersByCollection reads: the caption
@@ -205,7 +205,7 @@ Public Class ApNExportToExcel
                 .Add(m_ConfigNodeName, aProg.GetResString(ApFramework9.ApKeyConstants.strConfigNodeName))
             End With
 
-            '5. Check if info for found layers already is available -> cApLayer
+            ' Check if info for found layers already is available -> cApLayer
             Dim cColl As ApFramework9.dCollection = aProg.GetApLayersByCollection( _
                     cApLayers, wdColl)
             ' Key "0" holds the found layers and key "1" an ApError when none were found.

@@ -38,9 +38,7 @@ Imports Microsoft.VisualBasic
                 Dim sApp As String = ApNFunctions.GetInputFromList(al, "Select an application to reset target locations", m_app, sLastConfig)
                 ' A blank choice skips the reset and leaves sLastConfig unchanged.
                 If Not Trim(sApp) = vbNullString Then
-                    ' The Boolean is turned into "True"/"False" and back, so this holds only when
-                    ' the choice is exactly "All Applications".
-                    If Trim(CStr(sApp.Equals("All Applications"))) Then
+                    If sApp.Equals("All Applications") Then
                         ' Drop the pseudo entry so the list passed on holds only real application
                         ' names.
                         al.Remove("All Applications")
