@@ -55,10 +55,10 @@ Public Class ApConfig
     ''' </summary>
     Public Function Meter2OtherUnit(ByVal nOtherUnit As OtherUnit) As Double
         Select Case nOtherUnit
-            ' The F suffix makes these Single literals, so the widened Double returned carries
+            ' The F suffix and FeetPerMeter are Single, so the widened Double returned carries
             ' single-precision rounding and is not exactly 39.372 or 3.281.
             Case OtherUnit.Inch : Return 39.372F
-            Case OtherUnit.Foot : Return 3.281F
+            Case OtherUnit.Foot : Return FeetPerMeter
             Case OtherUnit.Mile : Return 0.000621401472017169
             Case OtherUnit.Kilometer : Return 0.001
             Case OtherUnit.Millimeter : Return 1000.0
@@ -450,7 +450,7 @@ Public Class ApConfig
 
         Dim pCLayerSymbology, pCLayerSymbologyTmp As IAnnotateLayerPropertiesCollection
         Dim pAnnoProps1, pAnnoProps2 As IAnnotateLayerProperties
-        Dim iRenderFeld As Integer
+        Dim iRenderFieldCount As Integer
         Try
             If layerFile Is Nothing Then
                 Dim bExist As Boolean
@@ -479,12 +479,12 @@ Public Class ApConfig
                             Dim pRenderer As IFeatureRenderer = pFLayerSymbology.Renderer
                             If TypeOf pRenderer Is UniqueValueRenderer Then
                                 Dim pUvr As IUniqueValueRenderer = pRenderer
-                                iRenderFeld = pUvr.FieldCount
+                                iRenderFieldCount = pUvr.FieldCount
                                 ' A unique value renderer is applied only if its last value
                                 ' field exists in the target feature class; otherwise the
                                 ' layer keeps its current renderer.
-                                If iRenderFeld > 0 Then
-                                    If pLayerToRender.FeatureClass.FindField(pUvr.Field(iRenderFeld - 1)) >= 0 Then _
+                                If iRenderFieldCount > 0 Then
+                                    If pLayerToRender.FeatureClass.FindField(pUvr.Field(iRenderFieldCount - 1)) >= 0 Then _
                                         pLayerToRender.Renderer = pFLayerSymbology.Renderer
                                 End If
                             Else
@@ -704,7 +704,6 @@ Public Class ApConfig
         dMapUnit2OutUnit = -1
         If Not pDataset Is Nothing Then
             Dim pSpaRef As ESRI.ArcGIS.Geometry.ISpatialReference = pDataset.SpatialReference
-            dMapUnit2OutUnit = -1
             If Not pSpaRef Is Nothing Then '
                 ' get map unit projection/geographic coordinate system
                 Select Case True
@@ -724,8 +723,8 @@ Public Class ApConfig
                     Case TypeOf pSpaRef Is ESRI.ArcGIS.Geometry.IGeographicCoordinateSystem, _
                          TypeOf pSpaRef Is ESRI.ArcGIS.Geometry.IGeographicCoordinateSystem2 '
 
-                        Dim pGeoSpateref As IGeographicCoordinateSystem = pSpaRef
-                        Dim pAngUnit As ESRI.ArcGIS.Geometry.IAngularUnit = pGeoSpateref.CoordinateUnit
+                        Dim pGeoSpaRef As IGeographicCoordinateSystem = pSpaRef
+                        Dim pAngUnit As ESRI.ArcGIS.Geometry.IAngularUnit = pGeoSpaRef.CoordinateUnit
                         If pAngUnit Is Nothing Then
                         Else
                             ' For geographic systems this is the angular unit's conversion
@@ -1110,7 +1109,6 @@ L1:         '
     ''' Does nothing if pNode is not an element.
     ''' </summary>
     Public Shared Sub setAttribute(ByVal pNode As MSXML2.IXMLDOMNode, ByVal sName As String, ByVal sValue As String)
-        Dim ptmsel As MSXML2.IXMLDOMAttribute
         Try
             CType(pNode, MSXML2.IXMLDOMElement).setAttribute(sName, sValue)
         Catch ex As Exception
