@@ -372,8 +372,8 @@ Public Class ApFunctions
             pGeomColl = CType(pPolygon, IGeometryCollection)
             If pGeomColl.GeometryCount > 1 Then
                 Dim pPolygon1 As IPolygon
-                Dim nMaxPoints, i, j As Integer
-                Dim maxPointIndex As Integer
+                Dim nPoints, i, j As Integer
+                Dim maxRingIndex As Integer
                 ' tlength and tLengthOk are Long, so ring lengths are compared after rounding to
                 ' whole units. "Largest" here means longest perimeter, not greatest area.
                 Dim tlength, tLengthOk As Long
@@ -402,35 +402,35 @@ Public Class ApFunctions
                     ' tie, the one with the highest index becomes the longest ring. The others are
                     ' handled by the next loop.
                     If tlength = tLengthOk Then
-                        maxPointIndex = i 'determine if it is largest polygon
+                        maxRingIndex = i 'determine if it is largest polygon
                         ' The new polygon copies the ring's points in their original order, so an
                         ' interior ring yields a polygon with negative Area. extractByPolygon and
                         ' PolygonCleanUpInternal read that sign.
                         pPolygon1 = New PolygonClass
                         pPointColl0 = CType(pPolygon1, IPointCollection)
                         pPointColl1 = CType(pRing, IPointCollection)
-                        nMaxPoints = pPointColl1.PointCount
-                        For j = 0 To nMaxPoints - 1
+                        nPoints = pPointColl1.PointCount
+                        For j = 0 To nPoints - 1
                             pPoint = pPointColl1.Point(j)
                             pPointColl0.AddPoint(pPoint)
                         Next
                         ' The longest ring is added first, so it is the first item in For Each
                         ' order, and extractByPolygon depends on that. Keys are ring indices as
                         ' text, so each key is unique.
-                        getPolygons.Add(pPolygon1, CStr(maxPointIndex))
-                        indexOfMaxPoly = CStr(maxPointIndex)
+                        getPolygons.Add(pPolygon1, CStr(maxRingIndex))
+                        indexOfMaxPoly = CStr(maxRingIndex)
                         Exit For
                     End If
                 Next
                 For i = pGeomColl.GeometryCount - 1 To 0 Step -1
                     pRing = CType(pGeomColl.Geometry(i), IRing)
-                    If Not (i = maxPointIndex) Then
+                    If Not (i = maxRingIndex) Then
                         ' Exterior Ring
                         pPolygon1 = New PolygonClass
                         pPointColl0 = CType(pPolygon1, IPointCollection)
                         pPointColl1 = CType(pRing, IPointCollection)
-                        nMaxPoints = pPointColl1.PointCount
-                        For j = 0 To nMaxPoints - 1
+                        nPoints = pPointColl1.PointCount
+                        For j = 0 To nPoints - 1
                             pPoint = pPointColl1.Point(j)
                             pPointColl0.AddPoint(pPoint)
                         Next
@@ -467,16 +467,16 @@ Public Class ApFunctions
         Dim pRasterMathOp As ILogicalOp
         Dim pRasCondOp As IConditionalOp
         Dim i As Integer
-        Dim pRing As IArea
+        Dim pArea As IArea
         Dim pPolygon1 As IPolygon
         Dim pRasterDst1, pRasterDst1a, pRasterDst2, pRasterDst3 As IRaster
-        Dim possibleRing As String
+        Dim indexOfMaxPoly As String
         Dim pPolygons As Collection
         Dim bFoundInner As Boolean = False
         Dim mapRingDist As Double
         mapRingDist = 0
         Dim pTopoOp As ITopologicalOperator
-        Dim pPolygonBufferd As IPolygon
+        Dim pPolygonBuffered As IPolygon
         Dim tickStart As Long = System.DateTime.Now.Ticks
         Dim pRasterProps As IRasterProps
         Dim meanCellSize As Double
@@ -485,7 +485,7 @@ Public Class ApFunctions
 
         Try
             bFoundInner = False
-            pPolygons = getPolygons(pPolygon, possibleRing)
+            pPolygons = getPolygons(pPolygon, indexOfMaxPoly)
             pRasterExtractOp = New RasterExtractionOp()
             If pPolygons.Count = 1 Then
                 'single region raster
@@ -508,9 +508,9 @@ Public Class ApFunctions
                     ' Area are ignored.
                     If (i <> 0) Then
                         pPolygon1 = CType(pObj, IPolygon)
-                        pRing = CType(pPolygon1, IArea)
-                        If (pRing.Area > 0) Then
-                            mapRingDist = mapRingDist + (pRing.Area ^ 0.5)
+                        pArea = CType(pPolygon1, IArea)
+                        If (pArea.Area > 0) Then
+                            mapRingDist = mapRingDist + (pArea.Area ^ 0.5)
                         End If
                     End If
                     i = i + 1
@@ -528,16 +528,16 @@ Public Class ApFunctions
                 For Each pObj In pPolygons
                     pPolygon1 = CType(pObj, IPolygon)
                     i = i + 1
-                    pRing = CType(pPolygon1, IArea)
-                    If (pRing.Area > 0) Then
+                    pArea = CType(pPolygon1, IArea)
+                    If (pArea.Area > 0) Then
                         pRasterDst2 = CType(pRasterExtractOp.Polygon(pRaster, pPolygon1, True), IRaster)
                         ' Only the first polygon with positive Area, normally the longest ring, is
                         ' also extracted with the buffer. Later polygons fill only cells that are
                         ' still NoData in the merged raster and never overwrite cells already set.
                         If pRasterDst1 Is Nothing Then
                             pTopoOp = pPolygon1
-                            pPolygonBufferd = CType(pTopoOp.Buffer(mapRingDist), IPolygon)
-                            pRasterDst1a = CType(pRasterExtractOp.Polygon(pRaster, pPolygonBufferd, True), IRaster)
+                            pPolygonBuffered = CType(pTopoOp.Buffer(mapRingDist), IPolygon)
+                            pRasterDst1a = CType(pRasterExtractOp.Polygon(pRaster, pPolygonBuffered, True), IRaster)
 
 
                             pRasterDst1 = pRasCondOp.Con(pRasterMathOp.IsNull(pRasterDst2), pRasterDst1a, pRasterDst2)
@@ -552,8 +552,8 @@ Public Class ApFunctions
                 If bFoundInner Then
                     For Each pObj In pPolygons
                         pPolygon1 = CType(pObj, IPolygon)
-                        pRing = CType(pPolygon1, IArea)
-                        If (pRing.Area < 0) Then
+                        pArea = CType(pPolygon1, IArea)
+                        If (pArea.Area < 0) Then
                             pRasterDst2 = CType(pRasterExtractOp.Polygon(pRaster, pPolygon1, True), IRaster)
                             ' Two-argument Con returns NoData where the condition is false. The
                             ' merged value survives only where the interior-ring extract is
@@ -588,8 +588,8 @@ Public Class ApFunctions
         'remove interior polygon geometry whose area < 0
         Dim pGeomColl As IGeometryCollection
         Dim pPointColl0, pPointColl1 As IPointCollection
-        Dim pRing As IArea
-        Dim j, i, nMaxPoints As Integer
+        Dim pArea As IArea
+        Dim j, i, nPoints As Integer
         Dim pPoint As IPoint
         Dim pOriGeom As IRing
         Dim pRingGeom As IPolygon
@@ -607,14 +607,14 @@ Public Class ApFunctions
                     pRingGeom = New PolygonClass
                     pPointColl0 = CType(pRingGeom, IPointCollection)
                     pPointColl1 = CType(pOriGeom, IPointCollection)
-                    nMaxPoints = pPointColl1.PointCount
+                    nPoints = pPointColl1.PointCount
 
-                    For j = 0 To nMaxPoints - 1
+                    For j = 0 To nPoints - 1
                         pPoint = pPointColl1.Point(j)
                         pPointColl0.AddPoint(pPoint)
                     Next
-                    pRing = CType(pRingGeom, IArea)
-                    If (pRing.Area < 0) Then
+                    pArea = CType(pRingGeom, IArea)
+                    If (pArea.Area < 0) Then
                         pGeomColl.RemoveGeometries(i, 1)
                         nPolyCleaned = nPolyCleaned + 1
                     End If

@@ -40,7 +40,7 @@ Public Class ApNFunctions : Inherits ApFunctions
         Dim pXElem As MSXML2.IXMLDOMNode, pXLayer As MSXML2.IXMLDOMNode, pXNodes As MSXML2.IXMLDOMNodeList
         Dim pXElemN As MSXML2.IXMLDOMNode, pXNodesN As MSXML2.IXMLDOMNodeList
         Dim pXLayers As MSXML2.IXMLDOMNode, pXLayerNodes As MSXML2.IXMLDOMNodeList
-        Dim pXNodeN As MSXML2.IXMLDOMNode, pXElemFC As MSXML2.IXMLDOMNode, pXNodesFC As MSXML2.IXMLDOMNodeList
+        Dim pXNodeN As MSXML2.IXMLDOMNode, pXElemMapViews As MSXML2.IXMLDOMNode, pXNodesMapViews As MSXML2.IXMLDOMNodeList
         Dim pXElemC As MSXML2.IXMLDOMNode, FunctionTN As MSXML2.IXMLDOMNode, pTNode As MSXML2.IXMLDOMNode
         Dim pXElemApp As MSXML2.IXMLDOMNode, pXElemMap As MSXML2.IXMLDOMNode
         Dim pXNode As MSXML2.IXMLDOMNode, pXChild As MSXML2.IXMLDOMNode
@@ -84,9 +84,9 @@ Public Class ApNFunctions : Inherits ApFunctions
                 "='" & _
                 FunctionConfigName & ApNConfig.K_AttrEnd
             pXElemC = pProgMgr.pXMLMgr.GetNodeByName(sfxmlConfig, Nothing)
-            pXElemFC = pProgMgr.GetMapViewsNode(AppNodeT)
-            If pXElemFC IsNot Nothing Then
-                pXNodesFC = pXElemFC.childNodes()
+            pXElemMapViews = pProgMgr.GetMapViewsNode(AppNodeT)
+            If pXElemMapViews IsNot Nothing Then
+                pXNodesMapViews = pXElemMapViews.childNodes()
             End If
             If pXElemC Is Nothing = False Then
                 ' The parent is the ApFunctionDatasets list, which receives ActiveNode =
@@ -211,11 +211,11 @@ Public Class ApNFunctions : Inherits ApFunctions
                                                 ' Yes branch.
                                                 s = pProgMgr.pXMLMgr.GetAttributeValue(pXElem, pProgMgr.GetResString(ApFramework9.ApKeyConstants.K_STR_ID_CONST), Nothing)
                                                 If s <> "" Then
-                                                    If pXNodesFC Is Nothing = False Then
+                                                    If pXNodesMapViews Is Nothing = False Then
                                                         ' A fresh list of the map views for each layer id,
                                                         ' since the walk below uses the list up.
-                                                        pXNodesFC = pXElemFC.childNodes()
-                                                        pXNodeN = pXNodesFC.nextNode()
+                                                        pXNodesMapViews = pXElemMapViews.childNodes()
+                                                        pXNodeN = pXNodesMapViews.nextNode()
                                                         While pXNodeN Is Nothing = False
                                                             pXLayers = pProgMgr.pXMLMgr.GetChildNodeByName(pXNodeN, pProgMgr.GetResString(ApFramework9.ApKeyConstants.K_T_APLAYERS_CONST), True)
                                                             If pXLayers Is Nothing = False Then
@@ -234,7 +234,7 @@ Public Class ApNFunctions : Inherits ApFunctions
                                                                     End If
                                                                 Next
                                                             End If
-                                                            pXNodeN = pXNodesFC.nextNode()
+                                                            pXNodeN = pXNodesMapViews.nextNode()
                                                         End While
                                                     End If
                                                 End If
@@ -373,8 +373,8 @@ Public Class ApNFunctions : Inherits ApFunctions
         Dim lTime As Long = Date.Now.Ticks
         Dim bFound As Boolean
         Dim i As Integer, pField As ESRI.ArcGIS.Geodatabase.IField, pFieldType As ESRI.ArcGIS.Geodatabase.esriFieldType
-        Dim nRow As Integer = 1, nColumnIndex As Integer = -1, nRowIndex As Integer = -1
-        Dim htColIndex As Hashtable, htRowIndex As Hashtable, htColFormat As Hashtable, htRowFormat As Hashtable
+        Dim nFldIndex As Integer = 1, nColumnIndex As Integer = -1, nRowIndex As Integer = -1
+        Dim htColIndex As Hashtable, htRowIndex As Hashtable, htFldIndex As Hashtable, htFormat As Hashtable
         Dim sFormat As String = ""
         Dim j As Integer, pApField As ApFramework9.ApField, pRow As ESRI.ArcGIS.Geodatabase.IRow
         Dim xlDoc As Object, xlBook As Object, xlsheet As Object, sheetName As String, sXLFile As String
@@ -387,8 +387,8 @@ Public Class ApNFunctions : Inherits ApFunctions
         Try
             htRowIndex = New Hashtable
             htColIndex = New Hashtable
-            htRowFormat = New Hashtable
-            htColFormat = New Hashtable
+            htFormat = New Hashtable
+            htFldIndex = New Hashtable
 
 
             Try
@@ -427,16 +427,13 @@ Public Class ApNFunctions : Inherits ApFunctions
                         If pApField.index < 0 Then pApField.index = pCursor.Fields.FindFieldByAliasName(pApField.Alias)
                         If pApField.index < 0 Then pApField.index = pCursor.Fields.FindFieldByAliasName(pApField.Name)
 
-                        ' GetExcelParams fills (field index, row, col, format). Here FLDINDEX
-                        ' therefore lands in nRow and is stored in htColFormat, and the format
-                        ' string goes to htRowFormat. Both tables are read back with those
-                        ' meanings below. Add throws on a repeated TagName, which ends the export
-                        ' in the outer handler.
-                        If GetExcelParams(pApField, nRow, nRowIndex, nColumnIndex, sFormat) Then
-                            htRowFormat.Add(pApField.TagName, sFormat)
+                        ' GetExcelParams fills (field index, row, col, format). Add throws on a
+                        ' repeated TagName, which ends the export in the outer handler.
+                        If GetExcelParams(pApField, nFldIndex, nRowIndex, nColumnIndex, sFormat) Then
+                            htFormat.Add(pApField.TagName, sFormat)
                             htRowIndex.Add(pApField.TagName, nRowIndex)
                             htColIndex.Add(pApField.TagName, nColumnIndex)
-                            htColFormat.Add(pApField.TagName, nRow)
+                            htFldIndex.Add(pApField.TagName, nFldIndex)
                             bFound = True
                         End If
                     Next
@@ -449,18 +446,18 @@ Public Class ApNFunctions : Inherits ApFunctions
                 'Setup pApfields
                 pApFields = New ApFramework9.ApFieldsClass
                 j = pCursor.Fields.FieldCount
-                nRow = 1
+                nFldIndex = 1
                 For i = 0 To j - 1
                     pField = pCursor.Fields.Field(i)
                     pFieldType = pField.Type
                     If pFieldType <> ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeBlob And pField.Type <> ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry Then
                         pApField = pApFields.Create(pField.Name, ApFramework9.ApFieldMustExist.K_TRUE, pFieldType, pField.Name, Nothing, Nothing, Nothing, Nothing, 1)
                         pApField.index = i
-                        pApField.AdditionalParams = "FLDINDEX=" & CStr(nRow)
+                        pApField.AdditionalParams = "FLDINDEX=" & CStr(nFldIndex)
                         pApFields.Add(pApField, pApField.TagName)
-                        htColFormat.Add(pApField.TagName, nRow)
-                        htRowFormat.Add(pApField.TagName, "")
-                        nRow = nRow + 1
+                        htFldIndex.Add(pApField.TagName, nFldIndex)
+                        htFormat.Add(pApField.TagName, "")
+                        nFldIndex = nFldIndex + 1
                     End If
                 Next
             End If
@@ -557,13 +554,13 @@ Public Class ApNFunctions : Inherits ApFunctions
 
             If bExpField Then
                 For Each pApField In pApFields
-                    nRow = htColFormat.Item(pApField.TagName)
-                    If nRow > 0 And nStartRecIndex > 0 Then
+                    nFldIndex = htFldIndex.Item(pApField.TagName)
+                    If nFldIndex > 0 And nStartRecIndex > 0 Then
                         If bFldAsRow Then
-                            xlsheet.Cells(nRow, nStartRecIndex) = pApField.Alias
+                            xlsheet.Cells(nFldIndex, nStartRecIndex) = pApField.Alias
 
                         Else
-                            xlsheet.Cells(nStartRecIndex, nRow) = pApField.Alias
+                            xlsheet.Cells(nStartRecIndex, nFldIndex) = pApField.Alias
                         End If
                     End If
                 Next
@@ -586,14 +583,14 @@ Public Class ApNFunctions : Inherits ApFunctions
                         ' A field with no entry reads 0 here and lands on cell index 0, which the
                         ' check below skips. A field placed by ROW/COL reads -1 and uses its fixed
                         ' cell, which every record rewrites, so the last record's value stays.
-                        nRow = htColFormat.Item(pApField.TagName)
-                        If nRow >= 0 Then
+                        nFldIndex = htFldIndex.Item(pApField.TagName)
+                        If nFldIndex >= 0 Then
                             If bFldAsRow Then
-                                nRowIndex = nRow
+                                nRowIndex = nFldIndex
                                 nColumnIndex = nStartRecIndex
                             Else
                                 nRowIndex = nStartRecIndex
-                                nColumnIndex = nRow
+                                nColumnIndex = nFldIndex
                             End If
                         Else
 
@@ -610,7 +607,7 @@ Public Class ApNFunctions : Inherits ApFunctions
                             ' Numeric text is formatted with the field's FORMAT, e.g. FORMAT=0.00
                             ' turns "3.14159" into "3.14". The result is written as a string.
                             If IsNumeric(s) Then
-                                sFormat = GetFormat(htRowFormat, pApField.TagName)
+                                sFormat = GetFormat(htFormat, pApField.TagName)
                                 If sFormat <> "" Then
                                     xlsheet.Cells(nRowIndex, nColumnIndex) = Format(CDbl(s), sFormat)
                                 Else
@@ -804,41 +801,41 @@ Public Class ApNFunctions : Inherits ApFunctions
                                            Optional ByVal sConfigName As String = "All Applications", _
                                            Optional ByVal arAppNodes As ArrayList = Nothing)
         Dim lTime As Long = Date.Now.Ticks
-        Dim nMap As Integer, nElem As Integer, nMapCount As Integer, Agent As String, sLocation As String
+        Dim nMap As Integer, nElem As Integer, nMapCount As Integer, sLocationFolder As String, sMapElementName As String
         Dim pMap As ESRI.ArcGIS.Carto.IMap
         ' pApp is read outside the Try, so Nothing raises to the caller.
         Dim pMxDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument = pApp.Document
         If sConfigName = "" Then sConfigName = "HydroConfig"
         Try
             If pApProgMgr Is Nothing = False Then
-                Agent = pApProgMgr.GetResString(ApFramework9.ApKeyConstants.K_LOCATIONFOLDER)
+                sLocationFolder = pApProgMgr.GetResString(ApFramework9.ApKeyConstants.K_LOCATIONFOLDER)
                 If sConfigName.Equals("All Applications") Then
                     ' Without arAppNodes every application of the configuration is reset. Any
                     ' failure stops the rest silently.
                     If arAppNodes Is Nothing Then arAppNodes = ApConfig.GetApplicationNames
                     For nElem = 0 To arAppNodes.Count - 1
                         sConfigName = arAppNodes.Item(nElem)
-                        pApProgMgr.SetVectorLocation(sConfigName, Agent, "")
-                        pApProgMgr.SetRasterLocation(sConfigName, Agent, "")
-                        pApProgMgr.SetTimeSeriesLocation(sConfigName, Agent, "")
+                        pApProgMgr.SetVectorLocation(sConfigName, sLocationFolder, "")
+                        pApProgMgr.SetRasterLocation(sConfigName, sLocationFolder, "")
+                        pApProgMgr.SetTimeSeriesLocation(sConfigName, sLocationFolder, "")
                         For nMap = 0 To pMxDoc.Maps.Count - 1
                             pMap = pMxDoc.Maps.Item(nMap)
-                            sLocation = pApProgMgr.pUtils.GetMapElementName(pMxDoc, pMap.Name, Nothing)
-                            pApProgMgr.SetVectorLocation(sConfigName, Agent, sLocation)
-                            pApProgMgr.SetRasterLocation(sConfigName, Agent, sLocation)
-                            pApProgMgr.SetTimeSeriesLocation(sConfigName, Agent, sLocation)
+                            sMapElementName = pApProgMgr.pUtils.GetMapElementName(pMxDoc, pMap.Name, Nothing)
+                            pApProgMgr.SetVectorLocation(sConfigName, sLocationFolder, sMapElementName)
+                            pApProgMgr.SetRasterLocation(sConfigName, sLocationFolder, sMapElementName)
+                            pApProgMgr.SetTimeSeriesLocation(sConfigName, sLocationFolder, sMapElementName)
                         Next
                     Next
                 Else
-                    pApProgMgr.SetVectorLocation(sConfigName, Agent, "")
-                    pApProgMgr.SetRasterLocation(sConfigName, Agent, "")
-                    pApProgMgr.SetTimeSeriesLocation(sConfigName, Agent, "")
+                    pApProgMgr.SetVectorLocation(sConfigName, sLocationFolder, "")
+                    pApProgMgr.SetRasterLocation(sConfigName, sLocationFolder, "")
+                    pApProgMgr.SetTimeSeriesLocation(sConfigName, sLocationFolder, "")
                     For nMap = 0 To pMxDoc.Maps.Count - 1
                         pMap = pMxDoc.Maps.Item(nMap)
-                        sLocation = pApProgMgr.pUtils.GetMapElementName(pMxDoc, pMap.Name, Nothing)
-                        pApProgMgr.SetVectorLocation(sConfigName, Agent, sLocation)
-                        pApProgMgr.SetRasterLocation(sConfigName, Agent, sLocation)
-                        pApProgMgr.SetTimeSeriesLocation(sConfigName, Agent, sLocation)
+                        sMapElementName = pApProgMgr.pUtils.GetMapElementName(pMxDoc, pMap.Name, Nothing)
+                        pApProgMgr.SetVectorLocation(sConfigName, sLocationFolder, sMapElementName)
+                        pApProgMgr.SetRasterLocation(sConfigName, sLocationFolder, sMapElementName)
+                        pApProgMgr.SetTimeSeriesLocation(sConfigName, sLocationFolder, sMapElementName)
                     Next
                 End If
 
