@@ -44,7 +44,6 @@ Public Class ApNFrmConfig
         Dim iLevel As Integer
         Dim sErrMsg As String
         Dim sMsg As String
-Err_Handler:
         Try
             ' Both combos are disabled when no configurations were found; in that case nothing is
             ' copied and OK only closes the form.
@@ -91,7 +90,6 @@ Err_Handler:
         Dim StartTick As Long = DateTime.Now.Ticks
         Dim i As Integer
         Dim nodeNames As ArrayList
-Err_Handler:
         Try
             bLoading = True
             sFunctionName = FunctionName
@@ -152,7 +150,6 @@ Err_Handler:
         Dim sActiveNode As String
         Dim sNodePath As String
         Dim sAttrValue As String
-Err_Handler:
         ' init sets this flag while it fills the application list, so this handler skips loading
         ' functions until an application is actually selected.
         If bLoading = True Then Exit Sub
@@ -244,7 +241,6 @@ Err_Handler:
         Dim sActiveNode As String
         Dim sNodePath As String
         Dim sAttrValue As String
-Err_Handler:
         ' Unlike the application handler there is no loading guard, so this runs each time the
         ' application handler selects a function.
         Try
