@@ -1,6 +1,6 @@
 Imports IxtaZa
 
-''' <summary>Job 5: the configuration loads once, opens the log and writes its first line.</summary>
+''' <summary>The configuration loads once, opens the log and writes its first line.</summary>
 <TestFixture>
 Public Class ConfigStartupTests
     <Test>

@@ -1,7 +1,7 @@
 Imports System.Linq
 Imports IxtaZa
 
-''' <summary>Job 2: Configure Function Parameters. The shipped configuration is reloaded after each test.</summary>
+''' <summary>Configure Function Parameters. The shipped configuration is reloaded after each test.</summary>
 <TestFixture>
 Public Class ConfigureFunctionTests
     Private Const HydroConfig As String = "ApApplications/HydroConfig/"

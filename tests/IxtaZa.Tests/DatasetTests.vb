@@ -1,7 +1,7 @@
 Imports IxtaZa
 Imports ESRI.ArcGIS.Geodatabase
 
-' Job 14: fields, domains, datasets, files and colours.
+' Fields, domains, datasets, files and colours.
 <TestFixture>
 Public Class DatasetTests
     Private Shared Function OpenCopy(sName As String, sAs As String, ByRef sFolder As String) As IFeatureClass

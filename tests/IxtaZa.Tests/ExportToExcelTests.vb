@@ -3,7 +3,7 @@ Imports IxtaZa
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Carto
 
-''' <summary>Job 3: Export To Excel; job 15 (part): GetExcelParams and GetHtParamsLocal.</summary>
+''' <summary>Export To Excel; GetExcelParams and GetHtParamsLocal.</summary>
 <TestFixture>
 Public Class ExportToExcelTests
     Private Const Fn As String = "ExportToExcel"

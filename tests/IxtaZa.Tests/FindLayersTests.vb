@@ -3,7 +3,7 @@ Imports IxtaZa
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geodatabase
 
-''' <summary>Job 6: ApConfig.findLayers and ApConfig.allLayersOk.</summary>
+''' <summary>ApConfig.findLayers and ApConfig.allLayersOk.</summary>
 <TestFixture>
 Public Class FindLayersTests
     ''' <summary>ApLayers read by the manager from an ApLayers element of our own.</summary>

@@ -3,7 +3,7 @@ Imports IxtaZa
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.DataSourcesFile
 
-''' <summary>Job 15 (part): the list and combo helpers, AddSlash, setAttribute, GetApplicationNames.</summary>
+''' <summary>The list and combo helpers, AddSlash, setAttribute, GetApplicationNames.</summary>
 <TestFixture>
 Public Class ListAndComboTests
     ''' <summary>The shipped configuration again, as the program loaded it.</summary>

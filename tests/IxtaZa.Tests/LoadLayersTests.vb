@@ -45,7 +45,7 @@ Friend Module DataFiles
     End Function
 End Module
 
-' Job 7: loadLayers from a data folder, layer files applied.
+' loadLayers from a data folder, layer files applied.
 <TestFixture>
 Public Class LoadLayersTests
     Const Layers As String = _

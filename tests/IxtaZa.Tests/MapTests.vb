@@ -3,7 +3,7 @@ Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
-' Job 10: zoom, selection and graphics on the document's focus map.
+' Zoom, selection and graphics on the document's focus map.
 <TestFixture>
 Public Class MapTests
     Private Shared Sub AssertExtent(expected As IEnvelope, actual As IEnvelope)

@@ -4,7 +4,7 @@ Imports System.Reflection
 Imports ESRI.ArcGIS.DataSourcesRaster
 Imports ESRI.ArcGIS.Geodatabase
 
-' Job 13: extractByPolygon on a 10 x 10 grid of 10-unit cells, values 1 to 100.
+' extractByPolygon on a 10 x 10 grid of 10-unit cells, values 1 to 100.
 <TestFixture>
 Public Class RasterTests
     ' The cell values of a result (the stand-in grid keeps them row by row, NaN = NoData).

@@ -1,6 +1,6 @@
 Imports IxtaZa
 
-''' <summary>Job 4: Reset Target Locations. The shipped configuration is reloaded after each test.</summary>
+''' <summary>Reset Target Locations. The shipped configuration is reloaded after each test.</summary>
 <TestFixture>
 Public Class ResetTargetsTests
     <TearDown>

@@ -1,7 +1,7 @@
 Imports IxtaZa
 Imports Microsoft.Win32
 
-''' <summary>Job 1: the toolbar and its menu, registered (Reg/Unreg) in MxCommandBars and PremierToolbars.</summary>
+''' <summary>The toolbar and its menu, registered (Reg/Unreg) in MxCommandBars and PremierToolbars.</summary>
 <TestFixture>
 Public Class ToolbarTests
     Private Const PremierToolbars As String = "Software\ESRI\ArcCatalog\Settings\PremierToolbars"
