@@ -925,7 +925,6 @@ L1:         '
     Public Function deleteField(ByVal pFC As IFeatureClass, ByVal sFieldName As String, Optional ByVal pField As IField = Nothing) As Boolean
         Try
             Dim pFields As IFields = pFC.Fields
-            Dim pFieldsEdit As IFieldsEdit = pFields
             If pField Is Nothing Then
                 Dim iField As Integer = pFields.FindField(sFieldName)
                 If iField >= 0 Then pField = pFields.Field(iField)

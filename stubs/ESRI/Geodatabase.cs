@@ -57,7 +57,6 @@ namespace ESRI.ArcGIS.Geodatabase
         int FindField(string name);
         int FindFieldByAliasName(string name);
     }
-    public interface IFieldsEdit { }
     public interface IRow { int OID { get; } object Value(int index); }
     public interface IFeature : IRow { IGeometry Shape { get; } }
     public interface ICursor { IFields Fields { get; } IRow NextRow(); }

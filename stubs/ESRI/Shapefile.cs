@@ -159,7 +159,7 @@ namespace ESRI.ArcGIS.Geodatabase
         internal int Column { get; }   // index into a row's stored values
     }
 
-    internal sealed class FieldSet : IFields, IFieldsEdit
+    internal sealed class FieldSet : IFields
     {
         internal readonly List<FieldDef> List = new List<FieldDef>();
         public int FieldCount => List.Count;
