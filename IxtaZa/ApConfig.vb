@@ -192,7 +192,6 @@ Public Class ApConfig
         Dim vCollection As ApFramework9.dCollection = New ApFramework9.dCollection
         Dim err As ApFramework9.ApError
         Dim msg As String
-        Dim sKey As String
         Try
             If sMapName = "" Then sMapName = apProgMgr.GetElementName(pMap)
             ' Each value is keyed by a resource string, and GetApLayersByCollection reads its
@@ -1123,7 +1122,6 @@ L1:         '
     Public Shared Function GetApplicationNames() As ArrayList
         Dim lStart As Long = System.DateTime.Now.Ticks()
         getApplicationNames = New ArrayList
-        Dim sTmp As String
         Dim sKey As String
         Try
             If Not apProgMgr Is Nothing Then

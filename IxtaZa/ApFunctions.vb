@@ -469,7 +469,7 @@ Public Class ApFunctions
         Dim i As Integer
         Dim pArea As IArea
         Dim pPolygon1 As IPolygon
-        Dim pRasterDst1, pRasterDst1a, pRasterDst2, pRasterDst3 As IRaster
+        Dim pRasterDst1, pRasterDst1a, pRasterDst2 As IRaster
         Dim indexOfMaxPoly As String
         Dim pPolygons As Collection
         Dim bFoundInner As Boolean = False

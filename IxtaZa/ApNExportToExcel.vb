@@ -65,12 +65,10 @@ Public Class ApNExportToExcel
     End Property
 
     Public Overrides Sub OnClick()
-        Dim tNow As Long = Now.Ticks
         Dim aLayers As ApFramework9.ApLayers
         Dim htParameters As Hashtable
         Dim lRes As Integer
         Dim pApLayer As ApFramework9.ApLayer
-        Dim cFields As ApFramework9.ApFields
         Dim aField As ApFramework9.ApField
 
         Try

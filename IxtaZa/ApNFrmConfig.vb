@@ -37,13 +37,10 @@ Public Class ApNFrmConfig
     Private Sub cmdOK_Click _
       (ByVal sender As System.Object, _
         ByVal e As System.EventArgs) Handles cmdOK.Click
-        Dim StartTick As Long = DateTime.Now.Ticks
         Dim iRet As Integer
         Dim pProgMgr As ApProgWorkMgr
-        Dim sName As String
         Dim iLevel As Integer
         Dim sErrMsg As String
-        Dim sMsg As String
         Try
             ' Both combos are disabled when no configurations were found; in that case nothing is
             ' copied and OK only closes the form.
@@ -87,7 +84,6 @@ Public Class ApNFrmConfig
     Public Sub init(Optional ByVal NodeName As String = "", Optional ByVal FunctionName As String = "", _
                     Optional ByVal Title As String = "Function Configurations", _
                     Optional ByVal ConfigLevel As Integer = 1)
-        Dim StartTick As Long = DateTime.Now.Ticks
         Dim i As Integer
         Dim nodeNames As ArrayList
         Try
@@ -139,14 +135,11 @@ Public Class ApNFrmConfig
     ''' selects a function, which in turn loads its configurations.
     ''' </summary>
     Private Sub cboApplications_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboApplications.SelectedIndexChanged
-        Dim StartTick As Long = DateTime.Now.Ticks
         Dim i As Integer
         Dim pProgMgr As ApProgWorkMgr
         Dim pFunctionConfigsNode As MSXML2.IXMLDOMNode
         Dim pFunctionConfigNode As MSXML2.IXMLDOMNode
         Dim pFunctionConfigNodes As MSXML2.IXMLDOMNodeList
-        Dim pParam As MSXML2.IXMLDOMNode
-        Dim sName As String
         Dim sActiveNode As String
         Dim sNodePath As String
         Dim sAttrValue As String
@@ -230,14 +223,10 @@ Public Class ApNFrmConfig
     ''' selects the active configuration.
     ''' </summary>
     Private Sub cboFunctions_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboFunctions.SelectedIndexChanged
-        Dim StartTick As Long = DateTime.Now.Ticks
         Dim i As Integer
         Dim pProgMgr As ApProgWorkMgr
-        Dim pFunctionConfigsNode As MSXML2.IXMLDOMNode
         Dim pFunctionConfigNode As MSXML2.IXMLDOMNode
         Dim pFunctionConfigNodes As MSXML2.IXMLDOMNodeList
-        Dim pParam As MSXML2.IXMLDOMNode
-        Dim sName As String
         Dim sActiveNode As String
         Dim sNodePath As String
         Dim sAttrValue As String

@@ -35,7 +35,6 @@ Public Class ApNFunctions : Inherits ApFunctions
     ''' sMsg.
     ''' </summary>
     Public Shared Function CopyConfigNodes(ByVal pProgMgr As ApFramework9.ApProgWorkMgr, ByVal AppNodeS As String, ByVal FunctionName As String, ByVal FunctionConfigName As String, ByVal AppNodeT As String, Optional ByVal ConfigLevel As Integer = 0, Optional ByRef sMsg As String = "") As Integer
-        Dim lTime As Long = Date.Now.Ticks
         Dim i As Integer, j As Integer, k As Integer, cnt As Integer
         Dim pXElem As MSXML2.IXMLDOMNode, pXLayer As MSXML2.IXMLDOMNode, pXNodes As MSXML2.IXMLDOMNodeList
         Dim pXElemN As MSXML2.IXMLDOMNode, pXNodesN As MSXML2.IXMLDOMNodeList
@@ -266,7 +265,6 @@ Public Class ApNFunctions : Inherits ApFunctions
     ''' layers silently.
     ''' </summary>
     Public Shared Function ExportApLayers2Excel(ByVal cApLayers As ApFramework9.ApLayers, Optional ByVal htParams As System.Collections.Hashtable = Nothing)
-        Dim lTime As Long = Date.Now.Ticks
         Dim htParamsLocal As System.Collections.Hashtable
         Dim pApField As ApFramework9.ApField
         Dim pApLayerTemp As ApFramework9.ApLayer
@@ -321,7 +319,6 @@ Public Class ApNFunctions : Inherits ApFunctions
         End Try
     End Function
     Public Shared Function ExportFeatureLayer2Excel(ByVal pFLayer As ESRI.ArcGIS.Carto.IFeatureLayer, ByVal htParams As System.Collections.Hashtable, Optional ByVal pApFields As ApFramework9.ApFields = Nothing) As Integer
-        Dim lTime As Long = Date.Now.Ticks
         Dim nCnt As Integer
         Try
             Dim pFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
@@ -348,7 +345,6 @@ Public Class ApNFunctions : Inherits ApFunctions
         End Try
     End Function
     Public Shared Function ExportTable2Excel(ByVal pTable As ESRI.ArcGIS.Geodatabase.ITable, ByVal htParams As System.Collections.Hashtable, Optional ByVal pApFields As ApFramework9.ApFields = Nothing) As Integer
-        Dim lTime As Long = Date.Now.Ticks
         Dim pCursor As ESRI.ArcGIS.Geodatabase.ICursor, nCnt As Integer
         Try
             ' Tables are always exported whole; no selection is consulted.
@@ -370,7 +366,6 @@ Public Class ApNFunctions : Inherits ApFunctions
         ByVal nCnt As Integer, _
         Optional ByVal bFldAsRow As Boolean = True, _
         Optional ByVal pApFields As ApFramework9.ApFields = Nothing) As Integer
-        Dim lTime As Long = Date.Now.Ticks
         Dim bFound As Boolean
         Dim i As Integer, pField As ESRI.ArcGIS.Geodatabase.IField, pFieldType As ESRI.ArcGIS.Geodatabase.esriFieldType
         Dim nFldIndex As Integer = 1, nColumnIndex As Integer = -1, nRowIndex As Integer = -1
@@ -677,7 +672,6 @@ Public Class ApNFunctions : Inherits ApFunctions
     ''' False.
     ''' </summary>
     Public Shared Function GetExcelParams(ByVal pApField As ApFramework9.ApField, ByRef nFldIndex As Integer, ByRef nRow As Integer, ByRef nCol As Integer, ByRef sFormat As String) As Boolean
-        Dim lTime As Long = Date.Now.Ticks
         Dim sValue As String
         GetExcelParams = False
         Try
@@ -721,7 +715,6 @@ Public Class ApNFunctions : Inherits ApFunctions
     ''' gives RECINDEX=3 and EXCELVISIBLE=0. Keys compare case-sensitively.
     ''' </summary>
     Public Shared Function GetHtParamsLocal(ByVal pApLayer As ApFramework9.ApLayer, ByVal htParams As System.Collections.Hashtable) As System.Collections.Hashtable
-        Dim lTime As Long = Date.Now.Ticks
         GetHtParamsLocal = New System.Collections.Hashtable
         Dim varKeys As Object
         Dim sKey As String
@@ -800,8 +793,7 @@ Public Class ApNFunctions : Inherits ApFunctions
     Public Shared Sub ResetDefaultLocation(ByVal pApp As IApplication, ByVal pApProgMgr As ApFramework9.ApProgWorkMgr, _
                                            Optional ByVal sConfigName As String = "All Applications", _
                                            Optional ByVal arAppNodes As ArrayList = Nothing)
-        Dim lTime As Long = Date.Now.Ticks
-        Dim nMap As Integer, nElem As Integer, nMapCount As Integer, sLocationFolder As String, sMapElementName As String
+        Dim nMap As Integer, nElem As Integer, sLocationFolder As String, sMapElementName As String
         Dim pMap As ESRI.ArcGIS.Carto.IMap
         ' pApp is read outside the Try, so Nothing raises to the caller.
         Dim pMxDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument = pApp.Document
